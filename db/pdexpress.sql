@@ -143,3 +143,13 @@ INSERT INTO Staff (STAFStaffID, STAFFirstName, STAFLastName, STAFBuildingID, STA
     VALUES ('pdexpress', 'PDExpress', 'Administrator', 'PDX', ENCRYPTBYKEY(KEY_GUID('PDExpressEncryptionKey'), 'pdexpress'));
 CLOSE SYMMETRIC KEY PDExpressEncryptionKey;
 GO
+
+-- The report designer's template: a new report starts from this layout.
+INSERT INTO RPTH (RPTHName, RPTHCategory, RPTHFormat, RPTHDateUploaded, RPTHReportLayout, RPTHUploadedBy)
+    VALUES ('$Template', 'Template', 'T', GETDATE(), '/// <XRTypeInfo>
+Connection=Data Source=(local);uid=pdexpress;
+Band=ReportHeader
+Label=New Report
+Band=Detail
+', 'pdexpress');
+GO

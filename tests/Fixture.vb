@@ -110,7 +110,11 @@ Public Class Dialogs
     Private Sub Tick_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Tick.Tick
         For Each Dialog As Form In Application.OpenForms.Cast(Of Form)().ToList()
             If Not Dialog.Modal OrElse Not Dialog.Visible Then Continue For
-            Shown.Add(Dialog.Text & ": " & String.Join(" ", AllControls(Dialog).Where(Function(c) TypeOf c Is Label OrElse TypeOf c Is TextBox).Select(Function(c) c.Text)))
+            ' Mono's message box draws its text itself and keeps it in a field of its own.
+            Dim Texts = AllControls(Dialog).Where(Function(c) TypeOf c Is Label OrElse TypeOf c Is TextBox).Select(Function(c) c.Text) _
+                .Concat(Dialog.GetType().GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.DeclaredOnly) _
+                .Where(Function(f) f.FieldType Is GetType(String)).Select(Function(f) CStr(f.GetValue(Dialog))))
+            Shown.Add(Dialog.Text & ": " & String.Join(" ", Texts))
             Dim Answer As String = If(Answers.Count > 0, Answers.Dequeue(), "OK")
             Dim Input As TextBox = AllControls(Dialog).OfType(Of TextBox)().FirstOrDefault()
             If Input IsNot Nothing AndAlso Answer.StartsWith("=") Then
