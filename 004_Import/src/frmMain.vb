@@ -44,7 +44,7 @@ Public Class frmMain
 
     Private Sub CleanUpDB()
         Dim RecCount As Integer = 0
-        RecCount = Common.GetCount("Select COUNT(*) From INFORMATION_SCHEMA Where COLUMN_NAME = 'STAFRequestFormID' AND COLUMN_DEFAULT Is Not Null", cnString)
+        RecCount = Common.GetCount("Select COUNT(*) From INFORMATION_SCHEMA.COLUMNS Where COLUMN_NAME = 'STAFRequestFormID' AND COLUMN_DEFAULT Is Not Null", cnString)
         If RecCount = 0 Then
             Common.ExecSQLCommand("ALTER TABLE [dbo].[Staff] ADD  DEFAULT (0) FOR [STAFRequestFormID]", cnString)
         End If
