@@ -121,6 +121,14 @@ CREATE TABLE [dbo].[UDEF] (
 )
 GO
 
+-- A table keyed on two fields, as Import's validation knows them (ROOMFacilityID, ROOMID).
+CREATE TABLE [dbo].[Room] (
+    [ROOMFacilityID] varchar(20) NOT NULL,
+    [ROOMID] varchar(20) NOT NULL,
+    CONSTRAINT [PK_Room] PRIMARY KEY ([ROOMFacilityID], [ROOMID])
+)
+GO
+
 -- Staff PINs and SSNs are stored encrypted with this key.
 CREATE MASTER KEY ENCRYPTION BY PASSWORD = 'PDExpress#Master#Key1'
 GO

@@ -1036,10 +1036,10 @@ Public Class frmMain
     ''' Returns the server's text from a full exception dump, or the whole input when
     ''' ".SqlException" is not in it. The +15 skips the 13 characters of ".SQLEXCEPTION" and the ":
     ''' " that follows the type name. Example: "...SqlClient.SqlException: Invalid column name 'x'."
-    ''' then CRLF returns "Invalid column name 'x'." with its closing period. The search is
-    ''' upper-cased, but Mid copies from the original, so casing survives. A period followed by CRLF
-    ''' must come after the start; otherwise lngStop is 0, the length is negative and Mid raises an
-    ''' exception.
+    ''' then a line end returns "Invalid column name 'x'." with its closing period. The search is
+    ''' upper-cased, but Mid copies from the original, so casing survives. A period followed by the
+    ''' dump's line end (Environment.NewLine, CRLF on Windows) must come after the start; otherwise
+    ''' lngStop is 0, the length is negative and Mid raises an exception.
     ''' </summary>
     Public Shared Function ExtractSQLMessage(ByVal ExceptionMessage As String) As String
 
@@ -1051,7 +1051,7 @@ Public Class frmMain
         strStart = ".SQLEXCEPTION"
         If InStr(UCase(ExceptionMessage), strStart) > 0 Then
             lngStart = InStr(UCase(ExceptionMessage), strStart) + 15
-            lngStop = InStr(lngStart, UCase(ExceptionMessage), "." & vbCrLf)
+            lngStop = InStr(lngStart, UCase(ExceptionMessage), "." & Environment.NewLine)
             strResult = Mid(ExceptionMessage, lngStart, lngStop - lngStart + 1)
         Else
             strResult = ExceptionMessage

@@ -3,7 +3,7 @@ Public Class frmSave
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         ' The main window gets CANCEL, SAVE or SAVEAS here.
         frmMain.SaveType = "CANCEL"
-        Me.Dispose()
+        Me.Close()
     End Sub
 
     Private Sub rbSaveas_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rbSaveas.CheckedChanged
@@ -34,7 +34,7 @@ Public Class frmSave
             frmMain.ReportName = Common.RemoveApostrophes(txtReportName.Text)
         End If
 
-        Me.Dispose()
+        Me.Close()
     End Sub
 
     Private Sub frmSave_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load

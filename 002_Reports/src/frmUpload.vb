@@ -67,7 +67,7 @@ Public Class frmUpload
         End If
     End Sub
 
-    Private Sub txtReportName_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub txtReportName_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtReportName.KeyPress
         'Prevent Apostrophes to be included in File Name
         If InStr(CStr(e.KeyChar), "'") > 0 Then e.Handled = True
     End Sub

@@ -239,6 +239,9 @@ Namespace DevExpress.XtraReports.UserDesigner
         Public Sub OpenReport(ByVal report As XtraReport)
             current = report
             ReportState = ReportState.Opened
+            For Each b As Band In report.Bands
+                AddHandler b.Controls.Changed, Sub() If current Is report Then ShowReport()
+            Next
             ShowReport()
             If owner.ActiveDesignPanel Is Me Then owner.FieldList.Fill(report)
         End Sub

@@ -24,8 +24,22 @@ Namespace DevExpress.XtraReports.UI
         Public ReadOnly Property DataBindings As New Collection(Of XRBinding)
     End Class
 
+    ''' <summary>A band's controls; a control added or removed raises Changed, so an open designer
+    ''' shows the band as it now is.</summary>
     Public Class XRControlCollection
         Inherits Collection(Of XRControl)
+
+        Friend Event Changed As EventHandler
+
+        Protected Overrides Sub InsertItem(ByVal index As Integer, ByVal item As XRControl)
+            MyBase.InsertItem(index, item)
+            RaiseEvent Changed(Me, EventArgs.Empty)
+        End Sub
+
+        Protected Overrides Sub RemoveItem(ByVal index As Integer)
+            MyBase.RemoveItem(index)
+            RaiseEvent Changed(Me, EventArgs.Empty)
+        End Sub
     End Class
 
     Public Class XRBinding

@@ -263,8 +263,10 @@ Public Class Session
         Return If(p >= 0, s.Substring(0, p), s)
     End Function
 
+    ''' <summary>SQLite's last line, ended with a period as SQL Server's messages are.</summary>
     Private Shared Function Clean(ByVal msg As String) As String
-        Return msg.Substring(msg.LastIndexOf(vbLf) + 1).Trim()
+        msg = msg.Substring(msg.LastIndexOf(vbLf) + 1).Trim()
+        Return If(msg.EndsWith("."), msg, msg & ".")
     End Function
 
     Private Sub Exec(ByVal sql As String)
