@@ -92,44 +92,56 @@ Public Class DbCollection
 End Class
 
 ''' <summary>
-''' Answers the message boxes and input boxes a call shows: a Windows Forms timer on the test's
-''' thread runs inside their modal loops, records each text and clicks the next answer given.
+''' Runs each step on the innermost modal window: a button text to click, "=text" typed into an input
+''' box then OK, or an action on the window. Steps run from the message loop, so a step may open the
+''' next modal window itself; every window met is recorded as "title: texts". A window still open
+''' when no step is left is closed, and that or a failed step fails the test on Dispose.
 ''' </summary>
-Public Class Dialogs
+Public NotInheritable Class Dialogs
     Implements IDisposable
-
     Public ReadOnly Shown As New List(Of String)
-    Private ReadOnly Answers As Queue(Of String)
+    Private ReadOnly Faults As New List(Of String)
+    Private ReadOnly Queue As Queue(Of Object)
     Private WithEvents Tick As New Timer With {.Interval = 100}
+    Private ReadOnly Busy As New HashSet(Of Form)
 
-    Public Sub New(ByVal ParamArray Answers() As String)
-        Me.Answers = New Queue(Of String)(Answers)
+    Public Sub New(ByVal ParamArray Items() As Object)
+        Queue = New Queue(Of Object)(Items)
         Tick.Start()
     End Sub
 
     Private Sub Tick_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Tick.Tick
-        For Each Dialog As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            If Not Dialog.Modal OrElse Not Dialog.Visible Then Continue For
-            ' Mono's message box draws its text itself and keeps it in a field of its own.
-            Dim Texts = AllControls(Dialog).Where(Function(c) TypeOf c Is Label OrElse TypeOf c Is TextBox).Select(Function(c) c.Text) _
-                .Concat(Dialog.GetType().GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.DeclaredOnly) _
-                .Where(Function(f) f.FieldType Is GetType(String)).Select(Function(f) CStr(f.GetValue(Dialog))))
-            Shown.Add(Dialog.Text & ": " & String.Join(" ", Texts))
-            Dim Answer As String = If(Answers.Count > 0, Answers.Dequeue(), "OK")
-            Dim Input As TextBox = AllControls(Dialog).OfType(Of TextBox)().FirstOrDefault()
-            If Input IsNot Nothing AndAlso Answer.StartsWith("=") Then
-                Input.Text = Answer.Substring(1)
-                Answer = "OK"
-            End If
-            Dim Target As Button = AllControls(Dialog).OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = Answer)
-            If Target Is Nothing Then Throw New Exception("No button " & Answer & " on " & Dialog.Text)
-            Target.PerformClick()
-        Next
+        Dim Top As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal AndAlso f.Visible)
+        If Top Is Nothing OrElse Busy.Contains(Top) Then Return
+        ' Mono's message box keeps its text in a field of its own.
+        Shown.Add(Top.Text & ": " & String.Join(" ", AllControls(Top).Where(Function(c) TypeOf c Is Label OrElse TypeOf c Is TextBox).Select(Function(c) c.Text) _
+            .Concat(Top.GetType().GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.DeclaredOnly).Where(Function(f) f.FieldType Is GetType(String)).Select(Function(f) CStr(f.GetValue(Top))))))
+        Dim Item As Object = If(Queue.Count > 0, Queue.Dequeue(), Nothing)
+        Busy.Add(Top)
+        Top.BeginInvoke(New MethodInvoker(Sub() Run(Top, Item)))
     End Sub
 
-    Private Shared Function AllControls(ByVal Parent As Control) As IEnumerable(Of Control)
-        Return Parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
-    End Function
+    Private Sub Run(ByVal Window As Form, ByVal Item As Object)
+        Try
+            If Item Is Nothing Then
+                Faults.Add("Left open: " & Window.Text)
+                Window.Dispose()
+            ElseIf TypeOf Item Is String Then
+                Dim Answer As String = CStr(Item)
+                If Answer.StartsWith("=") Then
+                    AllControls(Window).OfType(Of TextBox)().First().Text = Answer.Substring(1)
+                    Answer = "OK"
+                End If
+                AllControls(Window).OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = Answer).PerformClick()
+            Else
+                CType(Item, [Delegate]).DynamicInvoke(Window)
+            End If
+        Catch ex As Exception
+            Faults.Add("Step failed on " & Window.Text & ": " & ex.ToString())
+        Finally
+            Busy.Remove(Window)
+        End Try
+    End Sub
 
     Public ReadOnly Property Text As String
         Get
@@ -138,7 +150,18 @@ Public Class Dialogs
     End Property
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Tick.Stop()
         Tick.Dispose()
+        If Faults.Count > 0 Then Throw New Exception(String.Join(vbLf, Faults))
     End Sub
+    Public Shared Function AllControls(ByVal Parent As Control) As IEnumerable(Of Control)
+        Return Parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
+    End Function
+
+    ''' <summary>The step that answers Mono's file dialog as a user does: the name typed into its box, then Open or Save.</summary>
+    Public Shared Function PickFile(ByVal FileName As String) As Action(Of Form)
+        Return Sub(Dialog As Form)
+                   AllControls(Dialog).OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = FileName
+                   AllControls(Dialog).OfType(Of Button)().First(Function(b) b.Text = "Open" OrElse b.Text = "Save").PerformClick()
+               End Sub
+    End Function
 End Class

@@ -41,55 +41,6 @@ Public Class ImportTests
         End Sub
     End Class
 
-    ' Runs each step on the next modal window: a button text to click, or an action on the window.
-    Private NotInheritable Class Modal
-        Implements IDisposable
-        Public ReadOnly Shown As New List(Of String)
-        Private ReadOnly Steps As Queue(Of Object)
-        Private WithEvents Tick As New Timer With {.Interval = 100}
-
-        Public Sub New(ByVal ParamArray Steps() As Object)
-            Me.Steps = New Queue(Of Object)(Steps)
-            Tick.Start()
-        End Sub
-
-        Private Sub Tick_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Tick.Tick
-            For Each Window As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                If Not Window.Modal OrElse Not Window.Visible Then Continue For
-                ' Mono's message box keeps its text in a field of its own.
-                Shown.Add(Window.Text & ": " & String.Join(" ", AllControls(Window).OfType(Of Label)().Select(Function(c) c.Text) _
-                    .Concat(Window.GetType().GetFields(Flags Or BindingFlags.DeclaredOnly).Where(Function(f) f.FieldType Is GetType(String)).Select(Function(f) CStr(f.GetValue(Window))))))
-                Dim Stp As Object = If(Steps.Count > 0, Steps.Dequeue(), "OK")
-                If TypeOf Stp Is String Then
-                    AllControls(Window).OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = CStr(Stp)).PerformClick()
-                Else
-                    CType(Stp, [Delegate]).DynamicInvoke(Window)
-                End If
-            Next
-        End Sub
-
-        Public ReadOnly Property Text As String
-            Get
-                Return String.Join(vbLf, Shown)
-            End Get
-        End Property
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            Tick.Dispose()
-        End Sub
-    End Class
-
-    Private Shared Function AllControls(ByVal Parent As Control) As IEnumerable(Of Control)
-        Return Parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
-    End Function
-
-    ' The file dialog's step: the path typed into its file name box, then Open or Save.
-    Private Shared Function PickFile(ByVal FileName As String) As Action(Of Form)
-        Return Sub(Dialog As Form)
-                   AllControls(Dialog).OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = FileName
-                   AllControls(Dialog).OfType(Of Button)().First(Function(b) b.Text = "Open" OrElse b.Text = "Save").PerformClick()
-               End Sub
-    End Function
 
     ' frmDeleteConfirmation's step: the customer ID typed (its KeyUp raised), then Confirm when it is enabled, else Cancel.
     Private Shared Function TypeCustomerID(ByVal CustomerID As String, ByVal Enabled As List(Of Boolean)) As Action(Of Form)
@@ -130,9 +81,9 @@ Public Class ImportTests
     End Function
 
     ' Chooses the table, then Open data file with the lines as its file.
-    Private Shared Function Open(ByVal S As Started, ByVal Table As String, ByVal ParamArray Lines() As String) As Modal
+    Private Shared Function Open(ByVal S As Started, ByVal Table As String, ByVal ParamArray Lines() As String) As Dialogs
         ChooseTable(S, Table)
-        Dim Answers As New Modal(PickFile(DataFile("data.txt", Lines)))
+        Dim Answers As New Dialogs(Dialogs.PickFile(DataFile("data.txt", Lines)), "OK")
         S.Main.toolOpen.PerformClick()
         Answers.Dispose()
         Return Answers
@@ -164,7 +115,7 @@ Public Class ImportTests
         Dim StaffCount As Integer = CInt(Db.Scalar("Select Count(*) From Staff"))
         Using S As New Started(StaffCount)
             Assert.Contains("Staff", S.Main.toolTableList.Items.Cast(Of String)())
-            Using Answers As New Modal("OK")
+            Using Answers As New Dialogs("OK")
                 ChooseTable(S, "Staff")
                 Assert.Contains("exceed the limit allowed by your software license", Answers.Text)
             End Using
@@ -197,7 +148,7 @@ Public Class ImportTests
             Assert.Equal("", S.Sheet.Cells(0, 0).Text)
             Assert.Equal(-1, S.Main.toolTableList.SelectedIndex)
             Assert.False(S.Main.toolOpen.Enabled OrElse S.Main.toolSave.Enabled OrElse S.Main.toolValidate.Enabled OrElse S.Main.toolDelete.Enabled)
-            Using Answers As Modal = Open(S, "Building", "BLDGName|Extra", "Hall|x")
+            Using Answers As Dialogs = Open(S, "Building", "BLDGName|Extra", "Hall|x")
                 Assert.Contains("key field(s) are not present in the import data:" & vbNewLine & vbNewLine & "BLDGBuildingID", Answers.Text)
             End Using
             Assert.False(S.Main.toolValidate.Enabled)
@@ -210,7 +161,7 @@ Public Class ImportTests
     Public Sub OpenRefusesFilesThatAreNotTabDelimitedText(ByVal Name As String, ByVal Heading As String, ByVal Row As String, ByVal Message As String)
         Using S As New Started()
             ChooseTable(S, "Staff")
-            Using Answers As New Modal(PickFile(DataFile(Name, Heading, Row)), "OK")
+            Using Answers As New Dialogs(Dialogs.PickFile(DataFile(Name, Heading, Row)), "OK")
                 S.Main.toolOpen.PerformClick()
                 Assert.Contains(Message, Answers.Text)
             End Using
@@ -224,7 +175,7 @@ Public Class ImportTests
         Using S As New Started()
             Open(S, "Staff", "STAFStaffID|First", "impm1|Ann")
             Dim Listed As New List(Of String)
-            Using Answers As New Modal(Sub(Dialog As Form)
+            Using Answers As New Dialogs(Sub(Dialog As Form)
                                            Dim Map As frmMap = CType(Dialog, frmMap)
                                            Listed.AddRange(Map.cUnmappedFields.Items.Cast(Of String)())
                                            Map.cUnmappedFields.SelectedItem = "STAFFirstName"
@@ -237,7 +188,7 @@ Public Class ImportTests
             Assert.Equal("STAFFirstName", S.Sheet.Columns(1).Label)
             Assert.Equal(Color.White, S.Sheet.Columns(1).BackColor)
             Assert.Equal("1", Field("STAFFirstName")("MappedColumn").ToString())
-            Using Answers As New Modal(Sub(Dialog As Form)
+            Using Answers As New Dialogs(Sub(Dialog As Form)
                                            CType(Dialog, frmMap).rbClear.Checked = True
                                            CType(Dialog, frmMap).btnOK.PerformClick()
                                        End Sub)
@@ -344,7 +295,7 @@ Public Class ImportTests
         Using S As New Started(CInt(Db.Scalar("Select Count(*) From Staff")) + 1)
             Open(S, "Staff", "STAFStaffID|STAFBuildingID", "impl1|IMPB1", "impl2|IMPB1", "impl3|IMPB1")
             S.Main.toolValidate.PerformClick()
-            Using Answers As New Modal("Yes")
+            Using Answers As New Dialogs("Yes")
                 S.Main.toolImport.PerformClick()
                 Assert.Contains("Do you want to stop the Import?", Answers.Text)
             End Using
@@ -376,12 +327,12 @@ Public Class ImportTests
         Using S As New Started()
             Open(S, "Staff", "STAFStaffID|STAFFirstName", "imps1|Ann", "imps2|")
             Dim Csv As String = DataFile("saved.csv"), Txt As String = DataFile("saved.txt")
-            Using Answers As New Modal(PickFile(Csv), "OK")
+            Using Answers As New Dialogs(Dialogs.PickFile(Csv), "OK")
                 S.Main.toolSave.PerformClick()
                 Assert.Contains("The selected file does not have a .txt extension.", Answers.Text)
             End Using
             Assert.False(File.Exists(Csv))
-            Using Answers As New Modal(PickFile(Txt))
+            Using Answers As New Dialogs(Dialogs.PickFile(Txt))
                 S.Main.toolSave.PerformClick()
             End Using
             Assert.Equal("STAFStaffID" & vbTab & "STAFFirstName" & vbCrLf & "imps1" & vbTab & "Ann" & vbCrLf & "imps2" & vbTab & vbCrLf, File.ReadAllText(Txt))
@@ -397,7 +348,7 @@ Public Class ImportTests
             For Each Table As String In {"Staff", "Building"}
                 ChooseTable(S, Table)
                 Dim Enabled As New List(Of Boolean)
-                Using Answers As New Modal(TypeCustomerID("C000001", Enabled), "OK")
+                Using Answers As New Dialogs(TypeCustomerID("C000001", Enabled), "OK")
                     S.Main.toolDelete.PerformClick()
                     Assert.Contains("Records successfully deleted.", Answers.Text)
                 End Using
@@ -416,7 +367,7 @@ Public Class ImportTests
             Using S As New Started()
                 Db.Scalar("Insert Into Staff (STAFStaffID, STAFBuildingID) Values ('impx2', 'IMPB1')")
                 ChooseTable(S, "Staff")
-                Using Answers As New Modal(TypeCustomerID("C000001", New List(Of Boolean)), "OK")
+                Using Answers As New Dialogs(TypeCustomerID("C000001", New List(Of Boolean)), "OK")
                     S.Main.toolDelete.PerformClick()
                     Assert.Contains("Unable to delete all records in the [Staff] table because the PDExpress staff account has been deleted.", Answers.Text)
                 End Using
@@ -438,7 +389,7 @@ Public Class ImportTests
             Db.Scalar("Insert Into Staff (STAFStaffID, STAFBuildingID) Values ('impc1', 'IMPB1')")
             ChooseTable(S, "Staff")
             Dim Enabled As New List(Of Boolean)
-            Using Answers As New Modal(TypeCustomerID(CustomerID, Enabled))
+            Using Answers As New Dialogs(TypeCustomerID(CustomerID, Enabled))
                 S.Main.toolDelete.PerformClick()
             End Using
             Assert.Equal({False}, Enabled)
@@ -456,14 +407,14 @@ Public Class ImportTests
                 Dim Settings As frmSettings = Application.OpenForms.OfType(Of frmSettings)().Single()
                 Assert.Equal("127.0.0.1," & Db.Port, Settings.txtServer.Text)
                 Settings.txtSQLLoginPassword.Text = "wrong"
-                Using Answers As New Modal("OK")
+                Using Answers As New Dialogs("OK")
                     Settings.btnSave.PerformClick()
                     Assert.Contains("Unable to connect to the PDExpress database using these settings.", Answers.Text)
                 End Using
                 Assert.Equal("pdexpress", Reports.Common.GetAppSetting("SQLLoginPassword"))
                 Settings.txtSQLLoginPassword.Text = "pdexpress"
                 Settings.txtServer.Text = "localhost," & Db.Port
-                Using Answers As New Modal("OK")
+                Using Answers As New Dialogs("OK")
                     Settings.btnSave.PerformClick()
                     Assert.Contains("This software requires a valid software license key.", Answers.Text)
                 End Using

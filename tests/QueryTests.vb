@@ -34,73 +34,6 @@ Public Class QueryTests
         End Sub
     End Class
 
-    ''' <summary>
-    ''' Runs each step on the innermost modal window: a button text to click, "=text" typed into an input
-    ''' box then OK, or an action on the window. Steps run from the message loop, so a step may open the
-    ''' next modal window itself; every window met is recorded as "title: texts". A window still open
-    ''' when no step is left is closed, and that or a failed step fails the test on Dispose.
-    ''' </summary>
-    Private NotInheritable Class Steps
-        Implements IDisposable
-        Public ReadOnly Shown As New List(Of String)
-        Private ReadOnly Faults As New List(Of String)
-        Private ReadOnly Queue As Queue(Of Object)
-        Private WithEvents Tick As New Timer With {.Interval = 100}
-        Private ReadOnly Busy As New HashSet(Of Form)
-
-        Public Sub New(ByVal ParamArray Items() As Object)
-            Queue = New Queue(Of Object)(Items)
-            Tick.Start()
-        End Sub
-
-        Private Sub Tick_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Tick.Tick
-            Dim Top As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal AndAlso f.Visible)
-            If Top Is Nothing OrElse Busy.Contains(Top) Then Return
-            ' Mono's message box keeps its text in a field of its own.
-            Shown.Add(Top.Text & ": " & String.Join(" ", AllControls(Top).Where(Function(c) TypeOf c Is Label OrElse TypeOf c Is TextBox).Select(Function(c) c.Text) _
-                .Concat(Top.GetType().GetFields(Flags Or BindingFlags.DeclaredOnly).Where(Function(f) f.FieldType Is GetType(String)).Select(Function(f) CStr(f.GetValue(Top))))))
-            Dim Item As Object = If(Queue.Count > 0, Queue.Dequeue(), Nothing)
-            Busy.Add(Top)
-            Top.BeginInvoke(New MethodInvoker(Sub() Run(Top, Item)))
-        End Sub
-
-        Private Sub Run(ByVal Window As Form, ByVal Item As Object)
-            Try
-                If Item Is Nothing Then
-                    Faults.Add("Left open: " & Window.Text)
-                    Window.Dispose()
-                ElseIf TypeOf Item Is String Then
-                    Dim Answer As String = CStr(Item)
-                    If Answer.StartsWith("=") Then
-                        AllControls(Window).OfType(Of TextBox)().First().Text = Answer.Substring(1)
-                        Answer = "OK"
-                    End If
-                    AllControls(Window).OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = Answer).PerformClick()
-                Else
-                    CType(Item, [Delegate]).DynamicInvoke(Window)
-                End If
-            Catch ex As Exception
-                Faults.Add("Step failed on " & Window.Text & ": " & ex.ToString())
-            Finally
-                Busy.Remove(Window)
-            End Try
-        End Sub
-
-        Public ReadOnly Property Text As String
-            Get
-                Return String.Join(vbLf, Shown)
-            End Get
-        End Property
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            Tick.Dispose()
-            If Faults.Count > 0 Then Throw New Exception(String.Join(vbLf, Faults))
-        End Sub
-    End Class
-
-    Private Shared Function AllControls(ByVal Parent As Control) As IEnumerable(Of Control)
-        Return Parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
-    End Function
 
     ''' <summary>Two buildings, two staff with PIN and SSN (plain and encrypted), a view and saved queries.</summary>
     Private Shared Sub Seed()
@@ -135,7 +68,7 @@ Public Class QueryTests
 
     Private Shared Function Run(ByVal Main As frmMain, ByVal Sql As String, ByVal ParamArray Answers() As Object) As String
         Main.txtQuery.Text = Sql
-        Using S As New Steps(Answers)
+        Using S As New Dialogs(Answers)
             Main.btnRun.PerformClick()
             Return S.Text
         End Using
@@ -150,12 +83,6 @@ Public Class QueryTests
         Return Main.fpResults.Sheets(0).Columns.Select(Function(c) c.Label).ToList()
     End Function
 
-    Private Shared Function PickFile(ByVal FileName As String) As Action(Of Form)
-        Return Sub(Dialog As Form)
-                   AllControls(Dialog).OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = FileName
-                   AllControls(Dialog).OfType(Of Button)().First(Function(b) b.Text = "Save").PerformClick()
-               End Sub
-    End Function
 
     Private Shared Function TempFile(ByVal Name As String) As String
         Return Path.Combine(Path.GetTempPath(), "query-tests-" & Guid.NewGuid().ToString("N") & "-" & Name)
@@ -163,7 +90,7 @@ Public Class QueryTests
 
     ' The report designer, as its user works it.
     Private Shared Sub Toolbar(ByVal Designer As Form, ByVal Caption As String)
-        AllControls(Designer).OfType(Of ToolStrip)().First(Function(t) t.GetType() Is GetType(ToolStrip)).Items.Cast(Of ToolStripItem)().First(Function(i) i.Text = Caption).PerformClick()
+        Dialogs.AllControls(Designer).OfType(Of ToolStrip)().First(Function(t) t.GetType() Is GetType(ToolStrip)).Items.Cast(Of ToolStripItem)().First(Function(i) i.Text = Caption).PerformClick()
     End Sub
 
     ''' <summary>Double-clicks the field in the Field List, which puts it in the Detail band.</summary>
@@ -195,7 +122,7 @@ Public Class QueryTests
         Return Sub(F As Form)
                    Dim List As frmReportList = CType(F, frmReportList)
                    List.grdReports.CurrentCell = List.grdReports.Rows.Cast(Of DataGridViewRow)().First(Function(r) CInt(r.Cells(2).Value) = ID).Cells(0)
-                   AllControls(F).OfType(Of Button)().First(Function(b) b.Text = Button).PerformClick()
+                   Dialogs.AllControls(F).OfType(Of Button)().First(Function(b) b.Text = Button).PerformClick()
                End Sub
     End Function
 
@@ -234,7 +161,7 @@ Public Class QueryTests
                 Case 1 : Common.UpdateAppSetting("SQLLoginPassword", "wrong")
                 Case 3 : Db.Scalar("Insert Into DIST (DISTKey, DISTData) Values ('LICENSEKEY', @p0)", Common.Encrypt(LicenceTests.ExpiredKeyText))
             End Select
-            Using Answers As New Steps("OK")
+            Using Answers As New Dialogs("OK")
                 startup.RunMain(False)
                 Assert.Contains(Message, Answers.Text)
             End Using
@@ -334,13 +261,13 @@ Public Class QueryTests
             Filters(1) = "Query South"
             ' Only a .txt extension, in any case, is taken.
             Dim FileName As String = TempFile("results.csv")
-            Using Answers As New Steps(PickFile(FileName), "OK")
+            Using Answers As New Dialogs(Dialogs.PickFile(FileName), "OK")
                 S.Main.btnSaveResults.PerformClick()
                 Assert.Contains("The file must have a .txt extension.", Answers.Text)
             End Using
             Assert.False(File.Exists(FileName))
             FileName = TempFile("results.TXT")
-            Using Answers As New Steps(PickFile(FileName))
+            Using Answers As New Dialogs(Dialogs.PickFile(FileName))
                 S.Main.btnSaveResults.PerformClick()
             End Using
             Assert.Equal("BLDGBuildingID" & vbTab & "BLDGName" & vbCrLf & "QT2" & vbTab & "Query South" & vbCrLf, File.ReadAllText(FileName))
@@ -353,18 +280,18 @@ Public Class QueryTests
     Public Sub SaveQueryStoresItUnderItsNameAndDeleteAndNewRemoveIt()
         Using S As New Started()
             S.Main.txtQuery.Text = "Select STAFStaffID From Staff"
-            Using Answers As New Steps("=QT staff IDs")
+            Using Answers As New Dialogs("=QT staff IDs")
                 S.Main.btnSaveQuery.PerformClick()
             End Using
             Assert.Equal("Select STAFStaffID From Staff", Db.Scalar("Select QERYSQLCommand From QERY Where QERYName = 'QT staff IDs'"))
             Assert.Same(S.Main.tabQueries, S.Main.tabstrip.SelectedTab)
             S.Main.treeQueries.SelectedNode = S.Main.treeQueries.Nodes.Cast(Of TreeNode)().First(Function(n) n.Text = "QT staff IDs")
             Assert.True(S.Main.btnDeleteQueries.Visible)
-            Using Answers As New Steps("No")
+            Using Answers As New Dialogs("No")
                 S.Main.btnDeleteQueries.PerformClick()
             End Using
             Assert.Equal(1, Db.Scalar("Select Count(*) From QERY Where QERYName = 'QT staff IDs'"))
-            Using Answers As New Steps("Yes")
+            Using Answers As New Dialogs("Yes")
                 S.Main.btnDeleteQueries.PerformClick()
             End Using
             Assert.Equal(0, Db.Scalar("Select Count(*) From QERY Where QERYName = 'QT staff IDs'"))
@@ -385,7 +312,7 @@ Public Class QueryTests
             Const Sql As String = "Select STAFStaffID, STAFLastName From Staff Where STAFStaffID Like 'qt%'"
             Run(S.Main, Sql)
             Dim Seen As New List(Of String)
-            Using Answers As New Steps(
+            Using Answers As New Dialogs(
                     Sub(F As Form)
                         Seen.Add(Caption(F))
                         AddField(F, "STAFLastName")
@@ -424,7 +351,7 @@ Public Class QueryTests
         Using S As New Started(Design:=True)
             Dim Seen As New List(Of String)
             Dim Listed As New List(Of String)
-            Using Answers As New Steps(
+            Using Answers As New Dialogs(
                     Sub(F As Form) Toolbar(F, "Open..."),
                     Choose(Gone, "Delete Selected Report"), "OK",
                     Sub(F As Form)
@@ -460,7 +387,7 @@ Public Class QueryTests
         Dim Missing As Integer = AddReport("QT missing", Marker & vbCrLf & "Band=Detail" & vbCrLf)
         Using S As New Started(Design:=True)
             Dim Seen As New List(Of String)
-            Using Answers As New Steps(
+            Using Answers As New Dialogs(
                     Sub(F As Form) Toolbar(F, "Open..."), Choose(Broken, "Open"), "Yes",
                     EditQuery("Update Staff Set STAFZip = ''", Seen), "OK",
                     EditQuery("Select STAFFirstName From Staff"),
@@ -515,7 +442,7 @@ Public Class QueryTests
         If Length > 0 Then Name = New String("q"c, Length)
         Using S As New Started()
             S.Main.txtQuery.Text = "Select 1"
-            Using Answers As New Steps("=" & Name, "OK")
+            Using Answers As New Dialogs("=" & Name, "OK")
                 S.Main.btnSaveQuery.PerformClick()
                 Assert.Contains(Message, Answers.Text & S.Main.lblMessage.Text)
             End Using

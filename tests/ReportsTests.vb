@@ -72,33 +72,6 @@ Public Class ReportsTests
         Return GetType(frmMain).GetMethod(Name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Main, Args)
     End Function
 
-    ' Does Act, handing the first modal form it opens (a file dialog, the preview) to Answer.
-    Private Shared Sub WithModal(ByVal Act As Action, ByVal Answer As Action(Of Form))
-        Dim Tick As New Timer With {.Interval = 100}
-        AddHandler Tick.Tick, Sub()
-                                  Dim Modal As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Modal AndAlso f.Visible)
-                                  If Modal Is Nothing Then Return
-                                  Tick.Stop()
-                                  Answer(Modal)
-                              End Sub
-        Tick.Start()
-        Try
-            Act()
-        Finally
-            Tick.Dispose()
-        End Try
-    End Sub
-
-    ' Answers Mono's file dialog as a user does: the file name typed into its box, then Open or Save.
-    Private Shared Sub ChooseFile(ByVal Dialog As Form, ByVal FileName As String)
-        All(Dialog).OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = FileName
-        All(Dialog).OfType(Of Button)().First(Function(b) b.Text = "Open" OrElse b.Text = "Save").PerformClick()
-    End Sub
-
-    Private Shared Function All(ByVal Parent As Control) As IEnumerable(Of Control)
-        Return Parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(All(c)))
-    End Function
-
     <Fact>
     Public Sub StartCreatesThenUpdatesTheOdbcDataSource()
         startup.SQLDatabaseName = "PDExpress"
@@ -219,14 +192,15 @@ Public Class ReportsTests
         Dim Main As frmMain = Login("rr3")
         Tree(Main).SelectedNode = Tree(Main).Nodes(0)
         Dim Title As String = "", Rows As New List(Of String)
-        WithModal(Sub() Main.btnRun.PerformClick(),
-                  Sub(Preview)
-                      Title = Preview.Text
-                      For Each Item As ListViewItem In CType(CType(Preview, frmPreview).PrintControl1.Controls(0), ListView).Items
-                          Rows.Add(String.Join(" ", Item.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(s) s.Text)))
-                      Next
-                      Preview.Close()
-                  End Sub)
+        Using New Dialogs(New Action(Of Form)(Sub(Preview)
+                                                  Title = Preview.Text
+                                                  For Each Item As ListViewItem In CType(CType(Preview, frmPreview).PrintControl1.Controls(0), ListView).Items
+                                                      Rows.Add(String.Join(" ", Item.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(s) s.Text)))
+                                                  Next
+                                                  Preview.Close()
+                                              End Sub))
+            Main.btnRun.PerformClick()
+        End Using
         Assert.Equal("RR3 Designed", Title)
         Assert.Equal("Staff names", Rows(0))
         Assert.Contains("rr3 Last rr3", Rows)
@@ -245,7 +219,9 @@ Public Class ReportsTests
         Main.btnUpload.PerformClick()
         Dim Upload As frmUpload = Reports.My.MyProject.Forms.frmUpload
         Upload.txtReportName.Text = Name
-        WithModal(Sub() Upload.btnBrowse.PerformClick(), Sub(Dialog) ChooseFile(Dialog, FileName))
+        Using New Dialogs(Dialogs.PickFile(FileName))
+            Upload.btnBrowse.PerformClick()
+        End Using
         Assert.Equal(FileName, Upload.lblTemplateFileName.Text)
         Using New Dialogs("OK")
             Upload.btnUpload.PerformClick()
@@ -284,15 +260,14 @@ Public Class ReportsTests
         Dim Unknown As String = Path.Combine(Folder, "notes.txt"), Empty As String = Path.Combine(Folder, "empty.rpt")
         File.WriteAllText(Unknown, "notes")
         File.WriteAllText(Empty, "")
-        Dim After As Dialogs = Nothing
-        WithModal(Sub() Upload.btnBrowse.PerformClick(), Sub(Dialog)
-                                                             ChooseFile(Dialog, Unknown)
-                                                             After = New Dialogs("OK")
-                                                         End Sub)
-        After.Dispose()
-        Assert.Contains("The select file does not contain a recognized report format.", After.Text)
+        Using After As New Dialogs(Dialogs.PickFile(Unknown), "OK")
+            Upload.btnBrowse.PerformClick()
+            Assert.Contains("The select file does not contain a recognized report format.", After.Text)
+        End Using
         Assert.Equal("(none selected)", Upload.lblTemplateFileName.Text)
-        WithModal(Sub() Upload.btnBrowse.PerformClick(), Sub(Dialog) ChooseFile(Dialog, Empty))
+        Using New Dialogs(Dialogs.PickFile(Empty))
+            Upload.btnBrowse.PerformClick()
+        End Using
         Using Answers As New Dialogs("OK")
             Upload.btnUpload.PerformClick()
             Assert.Contains("The report file is corrupted or invalid.", Answers.Text)
@@ -309,7 +284,9 @@ Public Class ReportsTests
         Dim Main As frmMain = Login("rr6" & Format)
         Tree(Main).SelectedNode = Tree(Main).Nodes(0)
         Dim Target As String = Path.Combine(Folder, "download." & Extension)
-        WithModal(Sub() Main.btnDownload.PerformClick(), Sub(Dialog) ChooseFile(Dialog, Target))
+        Using New Dialogs(Dialogs.PickFile(Target))
+            Main.btnDownload.PerformClick()
+        End Using
         Assert.Equal(Encoding.UTF8.GetBytes(Layout & "é"), File.ReadAllBytes(Target))
     End Sub
 

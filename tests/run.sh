@@ -8,7 +8,14 @@ dotnet build PDExpress.slnx -nologo -v q -clp:ErrorsOnly
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
 export MONO_REGISTRY_PATH=$(mktemp -d)
 mkdir -p "$MONO_REGISTRY_PATH/LocalMachine/software/odbc/odbc.ini"
+# A display of its own: the first free number from 90, ready once its socket is there.
+display=90
+while [ -e /tmp/.X$display-lock ]; do display=$((display + 1)); done
+Xvfb :$display -screen 0 1280x1024x24 -nolisten tcp >/dev/null 2>&1 &
+xvfb=$!
+trap 'kill $xvfb' EXIT
+until [ -S /tmp/.X11-unix/X$display ]; do sleep 0.1; done
 status=0
-xvfb-run -a mono "$runner" tests/bin/Debug/net48/Tests.dll -noshadow -xml tests/bin/results.xml || status=$?
+DISPLAY=:$display mono "$runner" tests/bin/Debug/net48/Tests.dll -noshadow -xml tests/bin/results.xml || status=$?
 sed -n 's/.*<assembly [^>]*passed="\([0-9]*\)" failed="\([0-9]*\)".*/\1 passed, \2 failed/p' tests/bin/results.xml
 exit $status
