@@ -53,7 +53,7 @@ Public Class Db
     End Sub
 
     Private Shared Function StartServer(ByVal Arguments As String) As Process
-        Dim Info As New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SqlServer.exe") & """ --data """ & DataFolder & """ " & Arguments)
+        Dim Info As New ProcessStartInfo("mono", """" & Path.Combine(Path.GetDirectoryName(GetType(Db).Assembly.Location), "SqlServer.exe") & """ --data """ & DataFolder & """ " & Arguments)
         Info.UseShellExecute = False
         Info.RedirectStandardOutput = True
         Info.RedirectStandardError = True
@@ -61,7 +61,7 @@ Public Class Db
     End Function
 
     Private Shared Function FindRoot() As String
-        Dim Folder As String = AppDomain.CurrentDomain.BaseDirectory
+        Dim Folder As String = Path.GetDirectoryName(GetType(Db).Assembly.Location)
         Do Until File.Exists(Path.Combine(Folder, "pdexpress.config")) AndAlso Directory.Exists(Path.Combine(Folder, "db"))
             Folder = Path.GetDirectoryName(Folder.TrimEnd(Path.DirectorySeparatorChar))
         Loop
@@ -83,6 +83,8 @@ Public Class Db
 
     Public Sub Dispose() Implements IDisposable.Dispose
         If Not Server.HasExited Then Server.Kill()
+        Server.WaitForExit()
+        Directory.Delete(DataFolder, True)
     End Sub
 End Class
 

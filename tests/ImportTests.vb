@@ -73,7 +73,7 @@ Public Class ImportTests
 
     ' The lines ("|" for a tab) with CRLF endings in a new file of the temp folder.
     Private Shared Function DataFile(ByVal Name As String, ByVal ParamArray Lines() As String) As String
-        Dim Folder As String = Path.Combine(Path.GetTempPath(), "import-tests-" & Guid.NewGuid().ToString("N"))
+        Dim Folder As String = Path.Combine(Db.DataFolder, "import-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Folder)
         Dim FileName As String = Path.Combine(Folder, Name)
         If Lines.Length > 0 Then File.WriteAllText(FileName, String.Join(vbCrLf, Lines).Replace("|", vbTab) & vbCrLf)

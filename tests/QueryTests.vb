@@ -85,7 +85,7 @@ Public Class QueryTests
 
 
     Private Shared Function TempFile(ByVal Name As String) As String
-        Return Path.Combine(Path.GetTempPath(), "query-tests-" & Guid.NewGuid().ToString("N") & "-" & Name)
+        Return Path.Combine(Db.DataFolder, "query-" & Guid.NewGuid().ToString("N") & "-" & Name)
     End Function
 
     ' The report designer, as its user works it.

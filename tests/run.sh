@@ -16,6 +16,6 @@ xvfb=$!
 trap 'kill $xvfb' EXIT
 until [ -S /tmp/.X11-unix/X$display ]; do sleep 0.1; done
 status=0
-DISPLAY=:$display mono "$runner" tests/bin/Debug/net48/Tests.dll -noshadow -xml tests/bin/results.xml || status=$?
+DISPLAY=:$display mono "$runner" tests/bin/Debug/net48/Tests.dll -noshadow -noappdomain -xml tests/bin/results.xml || status=$?
 sed -n 's/.*<assembly [^>]*passed="\([0-9]*\)" failed="\([0-9]*\)".*/\1 passed, \2 failed/p' tests/bin/results.xml
 exit $status
