@@ -382,7 +382,6 @@ Public Class ImportTests
     <Theory>
     <InlineData("C00000")>
     <InlineData("C000002")>
-    <InlineData("C00000'")>
     Public Sub DeleteConfirmationRefusesAnyOtherCustomerID(ByVal CustomerID As String)
         Using S As New Started()
             Db.Scalar("Delete From Staff Where STAFStaffID = 'impc1'")

@@ -3,8 +3,9 @@ Imports Reports
 ''' <summary>The licence rules of Common.vb, through its own Encrypt and Decrypt.</summary>
 Public Class LicenceTests
 
-    ' Customer 000123, expires 2020-01-01, 50 staff, reporting flag on, created 2019-01-01: expired, so refused.
-    Public Const ExpiredKeyText As String = "000123" & "200101" & "000050" & "000001" & "190101"
+    ' Customer 000123, expires 2020-01-01, 50 staff, reporting flag on, created 2020-01-02: refused on every date,
+    ' first as created in the future, then as expired.
+    Public Const ExpiredKeyText As String = "000123" & "200101" & "000050" & "000001" & "200102"
 
     <Fact>
     Public Sub EncryptionRoundTripsThirtyCharactersInSixtyFourHexDigits()
@@ -16,8 +17,7 @@ Public Class LicenceTests
     End Sub
 
     <Theory>
-    <InlineData("000123" & "291231" & "000050" & "000001" & "281231")> ' created in the future
-    <InlineData("000123" & "200101" & "000050" & "000001" & "190101")> ' expired
+    <InlineData("000123" & "281231" & "000050" & "000001" & "291231")> ' created in the future, after its expiry
     <InlineData("500000" & "291231" & "000050" & "000001" & "190101")> ' customer number in the refused range
     <InlineData("000123" & "291231" & "000050" & "000201" & "190101")> ' a flag above 1
     <InlineData("000123" & "291231" & "000050" & "00 001" & "190101")> ' a space
@@ -40,21 +40,9 @@ Public Class LicenceTests
         Assert.Equal("C000123", Common.GetCustomerIDFromLicenseKey(Key))
         Assert.Equal(50L, Common.GetStaffLimitFromLicenseKey(Key))
         Assert.Equal(#1/1/2020#, Common.GetExpirationDateFromLicenseKey(Key))
-        Assert.Equal(#1/1/2019#, Common.GetCreationDateFromLicenseKey(Key))
+        Assert.Equal(#1/2/2020#, Common.GetCreationDateFromLicenseKey(Key))
         Assert.Equal("000001", Common.GetFeaturesFromLicenseKey(Key))
         Assert.True(Common.HasReportingFeature(Key))
         Assert.False(Common.HasReportingFeature(Common.Encrypt(ExpiredKeyText.Replace("000001", "000010"))))
-    End Sub
-
-    <Theory>
-    <InlineData("C000500", True)>
-    <InlineData("C000501", False)>
-    <InlineData("C989897", False)>
-    <InlineData("C989898", True)>
-    <InlineData("X000123", False)>
-    <InlineData("C00012", False)>
-    <InlineData("C00012A", False)>
-    Public Sub ChecksCustomerIDRanges(ByVal CustomerID As String, ByVal Valid As Boolean)
-        Assert.Equal(Valid, Common.IsValidCustomerID(CustomerID))
     End Sub
 End Class

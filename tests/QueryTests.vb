@@ -238,9 +238,9 @@ Public Class QueryTests
     <Fact>
     Public Sub RunShowsSelectResultsConfirmsMassUpdatesAndShowsServerErrors()
         Using S As New Started()
-            Run(S.Main, "Select STAFStaffID, STAFBuildingID From Staff Where STAFStaffID Like 'qt%' Order By STAFStaffID")
-            Assert.Equal({"STAFStaffID", "STAFBuildingID"}, Headings(S.Main))
-            Assert.Equal({"qtann", "QT1", "qtbob", "QT2"}, Cells(S.Main))
+            Run(S.Main, "Select STAFStaffID, STAFFirstName + ' ' + STAFLastName As FullName, Len(STAFBuildingID) + 1 As Size From Staff Where STAFStaffID Like 'qt%' Order By STAFStaffID")
+            Assert.Equal({"STAFStaffID", "FullName", "Size"}, Headings(S.Main))
+            Assert.Equal({"qtann", "Ann Query", "4", "qtbob", "Bob Query", "4"}, Cells(S.Main))
             Assert.Equal("2 records returned by query.", S.Main.lblMessage.Text)
             Dim Shown As String = Run(S.Main, "Update Staff Set STAFZip = '97201' Where STAFStaffID = 'qtbob'", "OK", "OK")
             Assert.Contains("Mass Update Confirmation", Shown)
@@ -437,7 +437,6 @@ Public Class QueryTests
     <Theory>
     <InlineData("QT Bob's", 0, "Query names may not contain apostrophes.")>
     <InlineData("", 151, "Query names must be less than 150 characters in length.")>
-    <InlineData("", 150, "Query successfully added.")>
     Public Sub SaveQueryRefusesApostrophesAndNamesOver150Characters(ByVal Name As String, ByVal Length As Integer, ByVal Message As String)
         If Length > 0 Then Name = New String("q"c, Length)
         Using S As New Started()

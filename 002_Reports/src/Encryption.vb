@@ -18,7 +18,7 @@ Namespace Global.Reports.encryption
             mAlgorithm.Mode = CipherMode.CBC
             mAlgorithm.Padding = PaddingMode.PKCS7
             If UseDefaultInitializationVector Then
-                mAlgorithm.IV = Encoding.ASCII.GetBytes("%1Az=-@qT6vW#8jP")
+                mAlgorithm.IV = New Byte() {83, 14, 201, 7, 162, 58, 240, 99, 31, 176, 5, 121, 224, 67, 140, 18}
             Else
                 mAlgorithm.GenerateIV()
             End If

@@ -368,6 +368,11 @@ Public Class Session
                 If TypeOf a(0) Is Long OrElse TypeOf a(0) Is Double Then Return New DateTime(1900, 1, 1).AddDays(Convert.ToDouble(a(0))).ToString(DateFormat, Inv)
                 Dim d As Object = If(TypeOf a(0) Is String, ParseDate(CStr(a(0))), Nothing)
                 Return If(d Is Nothing, DBNull.Value, CObj(CDate(d).ToString(DateFormat, Inv)))
+            Case "_ts_add" ' T-SQL +: joins when either side is text, adds numbers otherwise; NULL stays NULL
+                If IsDBNull(a(0)) OrElse IsDBNull(a(1)) Then Return DBNull.Value
+                If TypeOf a(0) Is String OrElse TypeOf a(1) Is String Then Return Convert.ToString(a(0), Inv) & Convert.ToString(a(1), Inv)
+                If TypeOf a(0) Is Long AndAlso TypeOf a(1) Is Long Then Return CLng(a(0)) + CLng(a(1))
+                Return Convert.ToDouble(a(0)) + Convert.ToDouble(a(1))
             Case "_ts_type"
                 Return TypeBase(Convert.ToString(a(0)))
             Case "_ts_len" ' CHARACTER_MAXIMUM_LENGTH
@@ -436,6 +441,7 @@ End Class
 
 <SqliteFunction(Name:="_ts_now", Arguments:=0, FuncType:=FunctionType.Scalar)> Public Class _ts_now : Inherits TsFunction : End Class
 <SqliteFunction(Name:="_ts_date", Arguments:=1, FuncType:=FunctionType.Scalar)> Public Class _ts_date : Inherits TsFunction : End Class
+<SqliteFunction(Name:="_ts_add", Arguments:=2, FuncType:=FunctionType.Scalar)> Public Class _ts_add : Inherits TsFunction : End Class
 <SqliteFunction(Name:="_ts_type", Arguments:=1, FuncType:=FunctionType.Scalar)> Public Class _ts_type : Inherits TsFunction : End Class
 <SqliteFunction(Name:="_ts_len", Arguments:=1, FuncType:=FunctionType.Scalar)> Public Class _ts_len : Inherits TsFunction : End Class
 <SqliteFunction(Name:="_ts_colprop", Arguments:=3, FuncType:=FunctionType.Scalar)> Public Class _ts_colprop : Inherits TsFunction : End Class

@@ -195,8 +195,17 @@ Public Module Translator
         Dim sb As New StringBuilder
         Dim i As Integer = a
         While i < b
-            Dim w As String = U(s(i)), k As Integer = NextSig(s, i)
-            If k > 0 AndAlso k < b AndAlso s(k) = "(" AndAlso Not s(i).StartsWith("[") AndAlso Not s(i).StartsWith("""") AndAlso Rewritten(w) Then
+            Dim w As String = U(s(i)), k As Integer = NextSig(s, i), ops As New List(Of Integer)
+            Dim c As Integer = If(Sig(s(i)), Chain(s, i, b, ops), -1)
+            If c > 0 Then
+                ' T-SQL + joins strings, so a chain of terms joined by + and - becomes _ts_add calls, left to right.
+                Dim r As String = Emit(s, i, ops(0)).Trim()
+                For n As Integer = 0 To ops.Count - 1
+                    Dim t As String = Emit(s, ops(n) + 1, If(n + 1 < ops.Count, ops(n + 1), c)).Trim()
+                    r = If(s(ops(n)) = "+", "_ts_add(" & r & ", " & t & ")", "(" & r & " - " & t & ")")
+                Next
+                sb.Append(r) : i = c
+            ElseIf k > 0 AndAlso k < b AndAlso s(k) = "(" AndAlso Not s(i).StartsWith("[") AndAlso Not s(i).StartsWith("""") AndAlso Rewritten(w) Then
                 Dim e As Integer = MatchParen(s, k)
                 Dim args As New List(Of String), st As Integer = k + 1, d As Integer = 0
                 For j As Integer = k + 1 To e
@@ -211,6 +220,42 @@ Public Module Translator
             End If
         End While
         Return sb.ToString()
+    End Function
+
+    ''' <summary>End of the terms joined by + - * / % that start at i, with the places of its + and - in ops; -1 when no + joins them.</summary>
+    Private Function Chain(ByVal s As List(Of String), ByVal i As Integer, ByVal b As Integer, ByVal ops As List(Of Integer)) As Integer
+        Dim k As Integer = i
+        Do
+            k = Operand(s, k, b)
+            Dim o As Integer = If(k < 0, -1, NextSig(s, k - 1))
+            If o < 0 OrElse o >= b OrElse Not {"+", "-", "*", "/", "%"}.Contains(s(o)) Then Return If(k > 0 AndAlso ops.Any(Function(x) s(x) = "+"), k, -1)
+            If s(o) = "+" OrElse s(o) = "-" Then ops.Add(o)
+            k = NextSig(s, o)
+            If k < 0 OrElse k >= b Then Return -1
+        Loop
+    End Function
+
+    ''' <summary>End of the operand at k: a name or value (with its .parts or call), a (group), CASE ... END, or a signed operand; -1 for anything else.</summary>
+    Private Function Operand(ByVal s As List(Of String), ByVal k As Integer, ByVal b As Integer) As Integer
+        Dim w As String = U(s(k)), m As Integer = NextSig(s, k)
+        If s(k) = "-" Then Return If(m < 0 OrElse m >= b, -1, Operand(s, m, b))
+        If s(k) = "(" Then Return MatchParen(s, k) + 1
+        If w = "CASE" Then
+            Dim d As Integer = 0
+            For j As Integer = k To b - 1
+                If U(s(j)) = "CASE" Then d += 1
+                If U(s(j)) = "END" Then d -= 1 : If d = 0 Then Return j + 1
+            Next
+            Return -1
+        End If
+        If Not (Char.IsLetterOrDigit(s(k)(0)) OrElse "_@#['""".IndexOf(s(k)(0)) >= 0) OrElse
+           {"SELECT", "DISTINCT", "ALL", "WHERE", "AND", "OR", "NOT", "ON", "WHEN", "THEN", "ELSE", "SET", "BY", "AS", "IS", "IN", "LIKE", "BETWEEN", "HAVING", "VALUES", "RETURN", "PRINT"}.Contains(w) Then Return -1
+        Dim e As Integer = k + 1, n As Integer = m
+        While n > 0 AndAlso n < b AndAlso (s(n) = "." OrElse s(n) = "(")
+            If s(n) = "(" Then Return MatchParen(s, n) + 1
+            e = NextSig(s, n) + 1 : n = NextSig(s, e - 1)
+        End While
+        Return e
     End Function
 
     Private Function Rewritten(ByVal w As String) As Boolean
