@@ -159,6 +159,15 @@ Public NotInheritable Class Dialogs
         Return Parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
     End Function
 
+    ''' <summary>The grid of a spreadsheet control once it shows its sheet, which it catches up with from the message loop.</summary>
+    Public Shared Function ShownGrid(ByVal Spread As Control) As DataGridView
+        Dim Wait As Date = Now.AddMilliseconds(200)
+        Do While Now < Wait
+            Application.DoEvents()
+        Loop
+        Return Spread.Controls.OfType(Of DataGridView)().Single()
+    End Function
+
     ''' <summary>The step that answers Mono's file dialog as a user does: the name typed into its box, then Open or Save.</summary>
     Public Shared Function PickFile(ByVal FileName As String) As Action(Of Form)
         Return Sub(Dialog As Form)

@@ -95,11 +95,7 @@ Public Class ImportTests
 
     ' A double click on a column heading, once the grid shows the sheet.
     Private Shared Sub DoubleClickHeading(ByVal S As Started, ByVal Column As Integer)
-        Dim Wait As Date = Now.AddMilliseconds(200)
-        Do While Now < Wait
-            Application.DoEvents()
-        Loop
-        Dim Grid As DataGridView = S.Main.fpsheet.Controls.OfType(Of DataGridView)().Single()
+        Dim Grid As DataGridView = Dialogs.ShownGrid(S.Main.fpsheet)
         Dim Heading As Rectangle = Grid.GetCellDisplayRectangle(Column + 1, -1, False)
         GetType(Control).GetMethod("OnMouseDoubleClick", Flags).Invoke(Grid, {New MouseEventArgs(MouseButtons.Left, 2, Heading.X + 5, Heading.Y + 5, 0)})
     End Sub

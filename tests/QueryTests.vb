@@ -242,6 +242,16 @@ Public Class QueryTests
             Assert.Equal({"STAFStaffID", "FullName", "Size"}, Headings(S.Main))
             Assert.Equal({"qtann", "Ann Query", "4", "qtbob", "Bob Query", "4"}, Cells(S.Main))
             Assert.Equal("2 records returned by query.", S.Main.lblMessage.Text)
+            ' A narrower result after a wide one scrolled to its last columns.
+            Run(S.Main, "Select * From Staff")
+            Dim Grid As DataGridView = Dialogs.ShownGrid(S.Main.fpResults)
+            Dim Bar As ScrollBar = CType(GetType(DataGridView).GetProperty("HorizontalScrollBar", Flags).GetValue(Grid), ScrollBar)
+            Bar.Value = Bar.Maximum - Bar.LargeChange
+            GetType(ScrollBar).GetMethod("OnScroll", Flags).Invoke(Bar, {New ScrollEventArgs(ScrollEventType.ThumbPosition, Bar.Value)})
+            Run(S.Main, "Select STAFStaffID From Staff")
+            Grid = Dialogs.ShownGrid(S.Main.fpResults)
+            Grid.Refresh()
+            Assert.Equal("STAFStaffID", Grid.Columns(1).HeaderText)
             Dim Shown As String = Run(S.Main, "Update Staff Set STAFZip = '97201' Where STAFStaffID = 'qtbob'", "OK", "OK")
             Assert.Contains("Mass Update Confirmation", Shown)
             Assert.Equal("97201", Db.Scalar("Select STAFZip From Staff Where STAFStaffID = 'qtbob'"))

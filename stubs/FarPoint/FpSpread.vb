@@ -10,7 +10,7 @@ Namespace FarPoint.Win.Spread
         Inherits UserControl
         Implements System.ComponentModel.ISupportInitialize
 
-        Private WithEvents _grid As New DataGridView
+        Private WithEvents _grid As DataGridView
         Private WithEvents _tabs As New TabControl
         Private ReadOnly _menu As New ContextMenuStrip
         Private WithEvents _tip As New ToolTip
@@ -27,6 +27,19 @@ Namespace FarPoint.Win.Spread
         Public Sub New()
             SetStyle(ControlStyles.SupportsTransparentBackColor, True)
             Sheets = New SheetList(Me)
+            _tabs.Dock = DockStyle.Bottom
+            _tabs.Alignment = TabAlignment.Bottom
+            _tabs.Height = 24
+            _tip.OwnerDraw = True
+            Controls.Add(_tabs)
+            NewGrid()
+            ResetSettings()
+        End Sub
+
+        ' Also when columns go: Mono's grid keeps the first column it scrolled to, and paints past the last one.
+        Private Sub NewGrid()
+            Dim old As DataGridView = _grid
+            _grid = New DataGridView
             _grid.Dock = DockStyle.Fill
             _grid.VirtualMode = True
             _grid.RowHeadersVisible = False
@@ -36,13 +49,9 @@ Namespace FarPoint.Win.Spread
             _grid.ShowCellToolTips = False
             _grid.ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.AutoSize
             _grid.ColumnHeadersDefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft ' CellHorizontalAlignment.Left
-            _tabs.Dock = DockStyle.Bottom
-            _tabs.Alignment = TabAlignment.Bottom
-            _tabs.Height = 24
-            _tip.OwnerDraw = True
             Controls.Add(_grid)
-            Controls.Add(_tabs)
-            ResetSettings()
+            Controls.SetChildIndex(_grid, 0)
+            If old IsNot Nothing Then Controls.Remove(old) : old.Dispose()
         End Sub
 
         Public ReadOnly Property Sheets As SheetList
@@ -134,11 +143,9 @@ Namespace FarPoint.Win.Spread
             Dim gray As Color = If(s Is Nothing, Color.Empty, s.GrayAreaBackColor)
             If gray.IsEmpty AndAlso _interfaceRenderer IsNot Nothing Then gray = _interfaceRenderer.GrayAreaColor
             gray = If(gray.IsEmpty, SystemColors.ControlDark, gray)
-            If _grid.BackgroundColor <> gray Then _grid.BackgroundColor = gray
             Dim n As Integer = If(s Is Nothing, 0, s.ColumnCount) + 1
-            Do While _grid.Columns.Count > n
-                _grid.Columns.RemoveAt(_grid.Columns.Count - 1)
-            Loop
+            If _grid.Columns.Count > n Then NewGrid()
+            If _grid.BackgroundColor <> gray Then _grid.BackgroundColor = gray
             Do While _grid.Columns.Count < n
                 Dim gc As New DataGridViewTextBoxColumn With {.SortMode = DataGridViewColumnSortMode.NotSortable}
                 If _grid.Columns.Count = 0 Then
