@@ -9,28 +9,52 @@ Public Class MassChangeIDsTests
         Return Application.OpenForms.OfType(Of frmMain)().Single()
     End Function
 
-    Private Sub Change(ByVal Main As frmMain, ByVal OldID As String, ByVal NewID As String, ByVal Dialogs As Dialogs)
-        Main.cboIDField.SelectedItem = "Staff.STAFStaffID"
+    ' Closing the main window ends the program (Application.Exit); its quit message is taken here.
+    Private Sub Close(ByVal Main As frmMain)
+        Main.Close()
+        Application.DoEvents()
+    End Sub
+
+    ' Changes one ID as the user does and returns the fields listed in the confirmation.
+    Private Function Change(ByVal Main As frmMain, ByVal IDField As String, ByVal OldID As String, ByVal NewID As String) As String
+        Main.cboIDField.SelectedItem = IDField
         Main.txtOldID.Text = OldID
         Main.txtNewID.Text = NewID
-        Main.btnChange.PerformClick()
-    End Sub
+        Using Answers As New Dialogs("Yes", "OK")
+            Main.btnChange.PerformClick()
+            Return Answers.Text
+        End Using
+    End Function
+
+    Private Function Results(ByVal Main As frmMain) As List(Of String)
+        Return Main.lstResults.Items.Cast(Of String)().ToList()
+    End Function
 
     <Fact>
     Public Sub ChangesAnIDInEveryTableThatHoldsIt()
-        Db.Scalar("Insert Into Staff (STAFStaffID, STAFBuildingID) Values ('mc1', 'PDX')")
+        Db.Scalar("Insert Into Building (BLDGBuildingID) Values ('MB1')")
+        Db.Scalar("Insert Into Staff (STAFStaffID, STAFBuildingID) Values ('mc1', 'MB1')")
+        Db.Scalar("Insert Into Staff (STAFStaffID, STAFBuildingID, STAFUpdatedBy) Values ('mcx', 'PDX', 'mc1')")
         Db.Scalar("Insert Into SECR (SECRStaffID, SECRReportNumber) Values ('mc1', 1)")
+        Db.Scalar("Insert Into RPTH (RPTHName, RPTHUploadedBy) Values ('MC report', 'mc1')")
+        Db.Scalar("Insert Into VALH (VALHListID) Values ('ML1'); Insert Into VALD (VALDListID, VALDKey) Values ('ML1', 'k')")
+        Db.Scalar("Insert Into MFLT (MFLTValueList) Values ('ML1'); Insert Into UDEF (UDEFValueList) Values ('ML1')")
         Dim Main As frmMain = StartMain()
-        Assert.Contains("Staff.STAFStaffID", Main.cboIDField.Items.Cast(Of String)())
-        Using Answers As New Dialogs("Yes", "OK")
-            Change(Main, "mc1", "mc2", Answers)
-            Assert.Contains("SECR.SECRStaffID", Answers.Text)
-            Assert.Contains("2 rows changed", Answers.Text)
-        End Using
-        Assert.Equal(1, Db.Scalar("Select Count(*) From Staff Where STAFStaffID = 'mc2'"))
-        Assert.Equal(1, Db.Scalar("Select Count(*) From SECR Where SECRStaffID = 'mc2'"))
-        Assert.Equal("Total: 2 rows changed", Main.lstResults.Items(Main.lstResults.Items.Count - 1))
-        Main.Close()
+        Assert.Equal({"Building.BLDGBuildingID", "Room.ROOMFacilityID", "SECR.SECRStaffID", "Staff.STAFStaffID", "VALD.VALDListID", "VALH.VALHListID"}, Main.cboIDField.Items.Cast(Of String)())
+
+        Assert.Contains("4 rows changed", Change(Main, "Staff.STAFStaffID", "mc1", "mc2"))
+        Assert.Equal({"RPTH.RPTHUploadedBy: 1 rows changed", "SECR.SECRStaffID: 1 rows changed", "Staff.STAFStaffID: 1 rows changed", "Staff.STAFUpdatedBy: 1 rows changed", "Total: 4 rows changed"}, Results(Main))
+        Assert.Equal(1, Db.Scalar("Select Count(*) From RPTH Where RPTHUploadedBy = 'mc2'"))
+        Assert.Equal(1, Db.Scalar("Select Count(*) From Staff Where STAFUpdatedBy = 'mc2'"))
+
+        ' A building ID that a staff row uses, under its foreign key.
+        Assert.Contains("2 rows changed", Change(Main, "Building.BLDGBuildingID", "MB1", "MB2"))
+        Assert.Equal("MB2", Db.Scalar("Select STAFBuildingID From Staff Where STAFStaffID = 'mc2'"))
+        Assert.Equal(1, Db.Scalar("Select Count(*) From Building Where BLDGBuildingID = 'MB2'"))
+
+        Assert.Contains("4 rows changed", Change(Main, "VALH.VALHListID", "ML1", "ML2"))
+        Assert.Equal({"MFLT.MFLTValueList: 1 rows changed", "UDEF.UDEFValueList: 1 rows changed", "VALD.VALDListID: 1 rows changed", "VALH.VALHListID: 1 rows changed", "Total: 4 rows changed"}, Results(Main))
+        Close(Main)
     End Sub
 
     <Fact>
@@ -39,15 +63,30 @@ Public Class MassChangeIDsTests
         Db.Scalar("Insert Into SECR (SECRStaffID, SECRReportNumber) Values ('mc3', 1)")
         Dim Main As frmMain = StartMain()
         Using Answers As New Dialogs("OK")
-            Change(Main, "", "mc4", Answers)
+            Main.txtNewID.Text = "mc4"
+            Main.btnChange.PerformClick()
             Assert.Contains("Please enter both the Old ID and the New ID.", Answers.Text)
         End Using
         ' SECR changes first, then Staff fails on its key: the SECR change must be undone.
-        Using Answers As New Dialogs("Yes", "OK")
-            Change(Main, "mc3", "pdexpress", Answers)
-            Assert.Contains("No IDs were changed.", Answers.Text)
-        End Using
+        Assert.Contains("No IDs were changed.", Change(Main, "Staff.STAFStaffID", "mc3", "pdexpress"))
         Assert.Equal(1, Db.Scalar("Select Count(*) From SECR Where SECRStaffID = 'mc3'"))
-        Main.Close()
+        Close(Main)
+    End Sub
+
+    ' Below version 2009 the start opens Settings; a right database saved there opens the main window.
+    <Fact>
+    Public Sub ClosingTheMainWindowAfterTheSettingsPathEndsTheProgram()
+        Db.Scalar("Update DIST Set DISTData = '2008' Where DISTKey = 'VERSION'")
+        Try
+            Using Answers As New Dialogs("OK")
+                startup.RunMain(False)
+                Assert.Contains("upgraded to PDExpress 2009 or later", Answers.Text)
+            End Using
+        Finally
+            Db.Scalar("Update DIST Set DISTData = '2011' Where DISTKey = 'VERSION'")
+        End Try
+        Application.OpenForms.OfType(Of frmSettings)().Single().btnSave.PerformClick()
+        Close(Application.OpenForms.OfType(Of frmMain)().Single())
+        Assert.Empty(Application.OpenForms)
     End Sub
 End Class

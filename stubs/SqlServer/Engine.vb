@@ -126,10 +126,15 @@ Public Class Session
                     Case Else
                         Return Query(Translate(t), prms, "CREATE")
                 End Select
-            Case "ALTER" ' ALTER TABLE t ADD [CONSTRAINT n] DEFAULT (v) FOR c
+            Case "ALTER" ' ALTER TABLE t ADD [CONSTRAINT n] DEFAULT (v) FOR c | NOCHECK CONSTRAINT ALL | WITH CHECK CHECK CONSTRAINT ALL
                 Dim d As Integer = t.FindIndex(Function(x) U(x) = "DEFAULT"), f As Integer = t.FindLastIndex(Function(x) U(x) = "FOR")
                 If uw.Count > 3 AndAlso uw(1) = "TABLE" AndAlso uw(3) = "ADD" AndAlso d > 0 AndAlso f > d Then
                     AddDefault(w(2), w(w.Count - 1), t.GetRange(d + 1, f - d - 1))
+                ElseIf uw.Count > 3 AndAlso uw(1) = "TABLE" AndAlso uw(3) = "NOCHECK" Then
+                    Exec("PRAGMA defer_foreign_keys = ON")   ' foreign keys checked at the end of the transaction or by CHECK below
+                ElseIf uw.Count > 4 AndAlso uw(1) = "TABLE" AndAlso uw(uw.Count - 3) = "CHECK" AndAlso uw(uw.Count - 2) = "CONSTRAINT" Then
+                    Dim parent As Object = Scalar("SELECT parent FROM pragma_foreign_key_check(" & Lit(w(2)) & ")")
+                    If parent IsNot Nothing Then Throw New SqlError(547, "The ALTER TABLE statement conflicted with a FOREIGN KEY constraint. The conflict occurred in table ""dbo." & CStr(parent) & """.")
                 Else
                     Return Query(Translate(t), prms, "ALTER")
                 End If
