@@ -70,12 +70,22 @@ Public Class MassChangeIDsTests
         ' SECR changes first, then Staff fails on its key: the SECR change must be undone.
         Assert.Contains("No IDs were changed.", Change(Main, "Staff.STAFStaffID", "mc3", "pdexpress"))
         Assert.Equal(1, Db.Scalar("Select Count(*) From SECR Where SECRStaffID = 'mc3'"))
+        ' A key that no pattern covers, in a table the change leaves on: refused before the commit, and the next change works.
+        Db.Scalar("Insert Into Building (BLDGBuildingID) Values ('MB3')")
+        Db.Scalar("Create Table [dbo].[VLNK] ([VLNKID] int IDENTITY(1,1) NOT NULL, [VLNKHomeBldg] varchar(20) NULL, Constraint [PK_VLNK] Primary Key ([VLNKID]), Constraint [FK_VLNK_Building] Foreign Key ([VLNKHomeBldg]) References [dbo].[Building] ([BLDGBuildingID]))")
+        Try
+            Db.Scalar("Insert Into VLNK (VLNKHomeBldg) Values ('MB3')")
+            Assert.Contains("No IDs were changed.", Change(Main, "Building.BLDGBuildingID", "MB3", "MB4"))
+            Assert.Equal(1, Db.Scalar("Select Count(*) From Building Where BLDGBuildingID = 'MB3'"))
+        Finally
+            Db.Scalar("Drop Table VLNK")
+        End Try
+        Assert.Contains("1 rows changed", Change(Main, "Building.BLDGBuildingID", "MB3", "MB4"))
         Close(Main)
     End Sub
 
-    ' Below version 2009 the start opens Settings; a right database saved there opens the main window.
-    <Fact>
-    Public Sub ClosingTheMainWindowAfterTheSettingsPathEndsTheProgram()
+    ' Starts as Main does below version 2009: after its message the start opens Settings.
+    Private Function StartSettings() As frmSettings
         Db.Scalar("Update DIST Set DISTData = '2008' Where DISTKey = 'VERSION'")
         Try
             Using Answers As New Dialogs("OK")
@@ -85,7 +95,16 @@ Public Class MassChangeIDsTests
         Finally
             Db.Scalar("Update DIST Set DISTData = '2011' Where DISTKey = 'VERSION'")
         End Try
-        Application.OpenForms.OfType(Of frmSettings)().Single().btnSave.PerformClick()
+        Return Application.OpenForms.OfType(Of frmSettings)().Single()
+    End Function
+
+    ' Cancel in Settings ends the program; a right database saved there opens the main window, and closing it ends the program.
+    <Fact>
+    Public Sub CancelInSettingsOrClosingTheMainWindowAfterSavingEndsTheProgram()
+        StartSettings().btnCancel.PerformClick()
+        Application.DoEvents()
+        Assert.Empty(Application.OpenForms)
+        StartSettings().btnSave.PerformClick()
         Close(Application.OpenForms.OfType(Of frmMain)().Single())
         Assert.Empty(Application.OpenForms)
     End Sub

@@ -39,6 +39,12 @@ Public Class frmSettings
 
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         Me.Hide()
+
+        ' With frmMain not visible, Cancel ends the application.
+        If Not My.Forms.frmMain.Visible Then
+            Application.Exit()
+        End If
+
     End Sub
 
 End Class

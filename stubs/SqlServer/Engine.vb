@@ -133,7 +133,7 @@ Public Class Session
                 ElseIf uw.Count > 3 AndAlso uw(1) = "TABLE" AndAlso uw(3) = "NOCHECK" Then
                     Exec("PRAGMA defer_foreign_keys = ON")   ' foreign keys checked at the end of the transaction or by CHECK below
                 ElseIf uw.Count > 4 AndAlso uw(1) = "TABLE" AndAlso uw(uw.Count - 3) = "CHECK" AndAlso uw(uw.Count - 2) = "CONSTRAINT" Then
-                    Dim parent As Object = Scalar("SELECT parent FROM pragma_foreign_key_check(" & Lit(w(2)) & ")")
+                    Dim parent As Object = Scalar("SELECT parent FROM pragma_foreign_key_check")   ' every table, as NOCHECK defers them all
                     If parent IsNot Nothing Then Throw New SqlError(547, "The ALTER TABLE statement conflicted with a FOREIGN KEY constraint. The conflict occurred in table ""dbo." & CStr(parent) & """.")
                 Else
                     Return Query(Translate(t), prms, "ALTER")
@@ -373,9 +373,22 @@ Public Class Session
                 If TypeOf a(0) Is Long OrElse TypeOf a(0) Is Double Then Return New DateTime(1900, 1, 1).AddDays(Convert.ToDouble(a(0))).ToString(DateFormat, Inv)
                 Dim d As Object = If(TypeOf a(0) Is String, ParseDate(CStr(a(0))), Nothing)
                 Return If(d Is Nothing, DBNull.Value, CObj(CDate(d).ToString(DateFormat, Inv)))
-            Case "_ts_add" ' T-SQL +: joins when either side is text, adds numbers otherwise; NULL stays NULL
+            Case "_ts_add" ' T-SQL +: joins two strings; with a number, text is taken as a number, else as a date (days added), else error 245; NULL stays NULL
                 If IsDBNull(a(0)) OrElse IsDBNull(a(1)) Then Return DBNull.Value
-                If TypeOf a(0) Is String OrElse TypeOf a(1) Is String Then Return Convert.ToString(a(0), Inv) & Convert.ToString(a(1), Inv)
+                If TypeOf a(0) Is String AndAlso TypeOf a(1) Is String Then Return CStr(a(0)) & CStr(a(1))
+                For i As Integer = 0 To 1
+                    Dim l As Long, x As Double, t As String = Convert.ToString(a(i), Inv).Trim()
+                    If Not TypeOf a(i) Is String Then Continue For
+                    If Long.TryParse(t, NumberStyles.Integer, Inv, l) Then
+                        a(i) = l
+                    ElseIf Double.TryParse(t, NumberStyles.Float, Inv, x) Then
+                        a(i) = x
+                    ElseIf ParseDate(t) IsNot Nothing Then
+                        Return CDate(ParseDate(t)).AddDays(Convert.ToDouble(a(1 - i))).ToString(DateFormat, Inv)
+                    Else
+                        Throw New SqlError(245, "Conversion failed when converting the varchar value '" & t & "' to data type int.")
+                    End If
+                Next
                 If TypeOf a(0) Is Long AndAlso TypeOf a(1) Is Long Then Return CLng(a(0)) + CLng(a(1))
                 Return Convert.ToDouble(a(0)) + Convert.ToDouble(a(1))
             Case "_ts_type"
