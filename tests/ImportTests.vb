@@ -135,9 +135,9 @@ Public Class ImportTests
     <Fact>
     Public Sub OpeningADataFileLoadsAndMapsItNewClearsIt()
         Using S As New Started()
-            Open(S, "Staff", "STAFStaffID|Extra|STAFFirstName|STAFFirstName", "impo1|x|O'Neil|Ann", "impo2||""Bo""|")
-            Assert.Equal({"impo1", "x", "ONeil", "Ann", "impo2", "", "Bo", ""}, From r In {0, 1} From c In {0, 1, 2, 3} Select S.Sheet.Cells(r, c).Text)
-            Assert.Equal(2, S.Sheet.RowCount)
+            Open(S, "Staff", "STAFStaffID|Extra|STAFFirstName|STAFFirstName", "impo1|x|O'Neil|Ann", "|y|Cy|", "impo2||""Bo""|")
+            Assert.Equal({"impo1", "x", "ONeil", "Ann", "", "y", "Cy", "", "impo2", "", "Bo", ""}, From r In {0, 1, 2} From c In {0, 1, 2, 3} Select S.Sheet.Cells(r, c).Text)
+            Assert.Equal(3, S.Sheet.RowCount)
             Assert.Equal({Color.White, Color.LightGray, Color.White, Color.LightGray}, S.Sheet.Columns.Select(Function(c) c.BackColor))
             Assert.True(S.Main.toolValidate.Enabled AndAlso S.Main.toolSave.Enabled AndAlso Not S.Main.toolImport.Enabled)
             S.Main.toolNew.PerformClick()
@@ -264,6 +264,17 @@ Public Class ImportTests
             Assert.Equal({"Bob", "Baker"}, {Db.Scalar("Select STAFFirstName From Staff Where STAFStaffID = 'impu1'"), Db.Scalar("Select STAFLastName From Staff Where STAFStaffID = 'impu1'")})
             Assert.Equal(1, Db.Scalar("Select Count(*) From VALD Where VALDListID = 'IMPLN' And VALDKey = 'Baker'"))
             Assert.Equal("Staff Records: " & StaffCount, S.Main.lblStaffCount.Text)
+            ' A lost connection ends the import with its message and the Import button back.
+            startup.cnString = Db.ConnectionString.Replace("pwd=pdexpress", "pwd=wrong")
+            Try
+                Using Answers As New Dialogs("OK")
+                    S.Main.toolImport.PerformClick()
+                    Assert.Contains("Unable to import the data.", Answers.Text)
+                End Using
+            Finally
+                startup.cnString = Db.ConnectionString
+            End Try
+            Assert.True(S.Main.toolImport.Visible AndAlso Not S.Main.sbProgress.Visible)
         End Using
     End Sub
 

@@ -226,6 +226,11 @@ Public Class QueryTests
             Assert.Equal("Select" & vbCrLf & "BLDGBuildingID, BLDGName, MPDCKey, MPDCSubKey, MPDCData" & vbCrLf & "From Building, MPDC Where BLDGBuildingID = 'QT1' And MPDCKey = 'DatabaseVersion'", S.Main.txtQuery.Text)
             Assert.Equal({"BLDGBuildingID", "BLDGName", "MPDCKey", "MPDCSubKey", "MPDCData"}, Headings(S.Main))
             Assert.Equal("1 records returned by query.", S.Main.lblMessage.Text)
+            ' A view that lists plain columns is run as written.
+            Db.Scalar("Insert Into Views (VIEWName, VIEWDefinition) Values ('QT Plain', 'Select<BR>BLDGName<BR>From Building Where BLDGBuildingID = ''QT2''')")
+            Drop(S.Main, S.Main.tabViews, S.Main.treeViews, "QT Plain")
+            Assert.Equal("Select" & vbCrLf & "BLDGName" & vbCrLf & "From Building Where BLDGBuildingID = 'QT2'", S.Main.txtQuery.Text)
+            Assert.Equal({"Query South"}, Cells(S.Main))
             Drop(S.Main, S.Main.tabTables, S.Main.treeTables, "Building")
             Assert.Equal("Select " & vbCrLf & "BLDGBuildingID, BLDGName " & vbCrLf & "From Building", S.Main.txtQuery.Text)
             Assert.Contains("Query South", Cells(S.Main))

@@ -111,10 +111,12 @@ Public Class ReportsTests
             Assert.Equal({"127.0.0.1," & Db.Port, "PDExpress", "pdexpress", "PDExpress"}, {Settings.txtServer.Text, Settings.txtDatabase.Text, Settings.txtSQLLoginID.Text, Settings.txtODBCDSN.Text})
             Settings.txtODBCDSN.Text = "RR Settings"
             Settings.txtSQLLoginPassword.Text = "wrong"
+            Dim Before As String = startup.cnString
             Using Answers As New Dialogs("OK")
                 Settings.btnSave.PerformClick()
                 Assert.Contains("Unable to connect to the PDExpress database using these settings.", Answers.Text)
             End Using
+            Assert.Equal(Before, startup.cnString)
             Assert.Equal("PDExpress", Common.GetAppSetting("ODBCDataSourceName"))
             Settings.txtSQLLoginPassword.Text = "pdexpress"
             ' Saved, the start runs again and stops at the licence check (the database holds no key).
@@ -233,6 +235,8 @@ Public Class ReportsTests
         Else
             Assert.Equal(Layout, Db.Scalar("Select RPTHReportLayout From RPTH Where RPTHNumber = @p0", Number))
         End If
+        ' The template is closed again once read.
+        File.Open(FileName, FileMode.Open, FileAccess.ReadWrite, FileShare.None).Dispose()
         Assert.Equal(1, Db.Scalar("Select Count(*) From SECR Where SECRStaffID = @p0 And SECRReportNumber = @p1", StaffID, Number))
         Assert.Equal(Format <> "T", Tree(Main).Nodes.Cast(Of TreeNode)().Any(Function(n) n.Text = Name & " (" & Number & ")"))
     End Sub
@@ -272,6 +276,7 @@ Public Class ReportsTests
             Upload.btnUpload.PerformClick()
             Assert.Contains("The report file is corrupted or invalid.", Answers.Text)
         End Using
+        File.Open(Empty, FileMode.Open, FileAccess.ReadWrite, FileShare.None).Dispose()
         Assert.Equal(0, Db.Scalar("Select Count(*) From RPTH Where RPTHUploadedBy = 'rr5'"))
     End Sub
 

@@ -42,10 +42,15 @@ Public Class frmEditQuery
         ' A Nothing ReportID is sent as an empty string so the parameter always has a value.
         parReportID.Value = If(ReportID, String.Empty)
         cmd.Parameters.Add(parReportID)
-        cmd.ExecuteNonQuery()
-
-        cmd = Nothing
-        cn.Close()
+        Try
+            cmd.ExecuteNonQuery()
+        Catch ex As SqlClient.SqlException
+            MsgBox(ex.Message, MsgBoxStyle.Information, "Unable to Update Embedded Report Query.")
+            Exit Sub
+        Finally
+            cmd = Nothing
+            cn.Close()
+        End Try
         Me.Close()
     End Sub
 
@@ -63,8 +68,16 @@ Public Class frmEditQuery
                     Dim da As SqlClient.SqlDataAdapter
                     Dim ds As DataSet = New DataSet
                     ds.DataSetName = "PDExpress"
-                    da = New SqlClient.SqlDataAdapter(QueryText, cnString)
-                    da.Fill(ds, "Query")
+                    ' The text runs in a transaction that is never committed, so its changes are
+                    ' undone when the transaction is disposed.
+                    Using cn As New SqlClient.SqlConnection(cnString)
+                        cn.Open()
+                        Using Validation As SqlClient.SqlTransaction = cn.BeginTransaction()
+                            da = New SqlClient.SqlDataAdapter(QueryText, cn)
+                            da.SelectCommand.Transaction = Validation
+                            da.Fill(ds, "Query")
+                        End Using
+                    End Using
                 Catch ex As SqlClient.SqlException
                     msg(0) = "INVALID"
                     msg(1) = "The server responded (" & ex.Message.ToString & ") when attempting to run the Query."

@@ -170,11 +170,13 @@ Public Class frmMain
                 ReturnString.Append(row("Column_name").ToString & ", ")
             Next
 
-            If first Then
+            If ReturnString.Length = 0 Then
+                ' An entry that names no table (a plain column, or a table since dropped) is left
+                ' as written.
+            ElseIf first Then
                 ' Every occurrence of the entry in the text is replaced by the bare column list,
                 ' without a table prefix. Example: "Room.*" with columns RoomID and RoomName
-                ' becomes "RoomID, RoomName". At least one column must be found; with none, the
-                ' length is -2 and Left raises an exception.
+                ' becomes "RoomID, RoomName".
                 strSQL = Replace(strSQL, S, Microsoft.VisualBasic.Left(ReturnString.ToString, Len(ReturnString.ToString) - 2))
             Else
                 strSQL = Replace(strSQL, S, vbCrLf & Microsoft.VisualBasic.Left(ReturnString.ToString, Len(ReturnString.ToString) - 2))
@@ -896,9 +898,7 @@ Public Class frmMain
             ' report gets txtQuery's text instead.
             StrReport = strQuery(1)
             StrReport = UpdateConnectionString(StrReport)
-            ' Encoding.ASCII turns every non-ASCII character into '?', so a layout passes through
-            ' unchanged only if it is plain ASCII.
-            BArray = System.Text.Encoding.ASCII.GetBytes(StrReport)
+            BArray = System.Text.Encoding.UTF8.GetBytes(StrReport)
             Dim ms As New MemoryStream(BArray)
             Dim report As DevExpress.XtraReports.UI.XtraReport = DevExpress.XtraReports.UI.XtraReport.FromStream(ms, True)
             Dim myDataSet As New DataSet
@@ -1212,6 +1212,7 @@ Public Class frmMain
             frmMain.SelectedReportID = "CANCEL"
             Dim frm As New frmReportList
             frm.ShowDialog()
+            frm.Dispose()
             If frmMain.SelectedReportID = "CANCEL" Then Exit Sub
 
             Dim BArray As Byte()
@@ -1247,12 +1248,13 @@ Public Class frmMain
             ' An empty query part means the layout was stored without one, so the user is offered
             ' frmEditQuery instead of the report.
             If Len(strQuery(0)) = 0 Then
+                cn.Close()
                 EditQuery()
                 Exit Sub
             End If
 
             StrReport = frmMain.UpdateConnectionString(StrReport)
-            BArray = System.Text.Encoding.ASCII.GetBytes(StrReport)
+            BArray = System.Text.Encoding.UTF8.GetBytes(StrReport)
             Dim ms As New MemoryStream(BArray)
             Dim report As DevExpress.XtraReports.UI.XtraReport = DevExpress.XtraReports.UI.XtraReport.FromStream(ms, True)
 
@@ -1330,6 +1332,7 @@ Public Class frmMain
                         dlg.ShowDialog()
                     End If
                     ' Leaves before the field list refresh and the removed-fields message below.
+                    cn.Close()
                     Exit Sub
                 End Try
             Finally
@@ -1525,12 +1528,9 @@ Public Class frmMain
                     p4.Value = data
                     cmd.Parameters.Add(p4)
 
-                    ' After the insert, the highest RPTHNumber with format 'A' is read back and
-                    ' taken as the new report's ID.
-                    cmd.ExecuteNonQuery()
-
-                    'Get the ID from the database.
-                    strID = Common.GetValue("Select Top 1 RPTHNumber From RPTH Where RPTHFormat = 'A' Order By RPTHNumber DESC", cnString)
+                    ' The insert hands back the RPTHNumber it gave the new report, taken as its ID.
+                    cmd.CommandText &= "; Select SCOPE_IDENTITY()"
+                    strID = CStr(cmd.ExecuteScalar())
                     'Grant permissions to the report author.
                     GrantReportPermission(strID, startup.LoggedInStaffID, cmd)
                     ' Rewrites the caption to "name (id)" so a later SAVE parses this ID.
@@ -1594,7 +1594,7 @@ Public Class frmMain
                 strQuery = frmMain.ExtractQueryFromLayout(LOReader("RPTHReportLayout").ToString)
                 StrReport = strQuery(1)
                 StrReport = frmMain.UpdateConnectionString(StrReport)
-                BArray = System.Text.Encoding.ASCII.GetBytes(StrReport)
+                BArray = System.Text.Encoding.UTF8.GetBytes(StrReport)
                 Dim ms As New MemoryStream(BArray)
                 Dim report As DevExpress.XtraReports.UI.XtraReport = DevExpress.XtraReports.UI.XtraReport.FromStream(ms, True)
                 Dim myDataSet As New DataSet

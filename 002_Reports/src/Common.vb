@@ -84,10 +84,13 @@ Module Common
         cmd.CommandText = strSQL
         ' ExecuteScalar gives Nothing when there are no rows, and CInt turns that into 0. A NULL
         ' column comes back as DBNull, which CInt cannot convert. GetInteger maps both cases to 0.
-        GetCount = CInt(cmd.ExecuteScalar)
-        'Close the command object and the SqlConnection cn
-        cmd = Nothing
-        cnAdmin.Close()
+        Try
+            GetCount = CInt(cmd.ExecuteScalar)
+        Finally
+            'Close the command object and the SqlConnection cn
+            cmd = Nothing
+            cnAdmin.Close()
+        End Try
     End Function
 
     Public Function GetValue(ByVal strSQL As String, ByVal cnString As String) As String
@@ -104,7 +107,13 @@ Module Common
         cmd.Connection = cnAdmin
         cmd.CommandText = strSQL
 
-        oResult = cmd.ExecuteScalar()
+        Try
+            oResult = cmd.ExecuteScalar()
+        Finally
+            'Close the command object and the SqlConnection cn
+            cmd = Nothing
+            cnAdmin.Close()
+        End Try
 
         ' No rows (Nothing) and a NULL value (DBNull) both give "".
         If oResult Is Nothing Then
@@ -114,9 +123,6 @@ Module Common
         Else
             GetValue = ""
         End If
-        'Close the command object and the SqlConnection cn
-        cmd = Nothing
-        cnAdmin.Close()
     End Function
 
     Public Function GetInteger(ByVal strSQL As String, ByVal cnString As String) As Integer
@@ -133,7 +139,13 @@ Module Common
         cmd.Connection = cnAdmin
         cmd.CommandText = strSQL
 
-        oResult = cmd.ExecuteScalar
+        Try
+            oResult = cmd.ExecuteScalar
+        Finally
+            'Close the command object and the SqlConnection cn
+            cmd = Nothing
+            cnAdmin.Close()
+        End Try
         If oResult Is Nothing Then
             GetInteger = 0
         ElseIf Not IsDBNull(oResult) Then
@@ -141,9 +153,6 @@ Module Common
         Else
             GetInteger = 0
         End If
-        'Close the command object and the SqlConnection cn
-        cmd = Nothing
-        cnAdmin.Close()
     End Function
 
     Public Function GetBoolean(ByVal strSQL As String, ByVal cnString As String) As Boolean
@@ -160,7 +169,13 @@ Module Common
         cmd.Connection = cnAdmin
         cmd.CommandText = strSQL
 
-        oResult = cmd.ExecuteScalar
+        Try
+            oResult = cmd.ExecuteScalar
+        Finally
+            'Close the command object and the SqlConnection cn
+            cmd = Nothing
+            cnAdmin.Close()
+        End Try
         If oResult Is Nothing Then
             GetBoolean = False
         ElseIf Not IsDBNull(oResult) Then
@@ -173,9 +188,6 @@ Module Common
         Else
             GetBoolean = False
         End If
-        'Close the command object and the SqlConnection cn
-        cmd = Nothing
-        cnAdmin.Close()
     End Function
 
     Public Function ExecSQLCommand(ByVal strSQL As String, ByVal cnString As String) As Integer
@@ -191,10 +203,13 @@ Module Common
         cmd.CommandType = CommandType.Text
         cmd.Connection = cnAdmin
         cmd.CommandText = strSQL
-        cmd.ExecuteNonQuery()
-        'Close the command object and the SqlConnection cn
-        cmd = Nothing
-        cnAdmin.Close()
+        Try
+            ExecSQLCommand = cmd.ExecuteNonQuery()
+        Finally
+            'Close the command object and the SqlConnection cn
+            cmd = Nothing
+            cnAdmin.Close()
+        End Try
     End Function
 
     Public Function UBool(ByVal BoolValue As Boolean) As String

@@ -148,6 +148,8 @@ Public Class frmMain
     Dim ReportNumber As String = ""
     Dim sReportFormat As String = ""
 
+    If treeReports.SelectedNodes.Count = 0 Then Exit Sub
+
     Dim aryTagValue
 
     'Get first node
@@ -344,7 +346,11 @@ Public Class frmMain
     daReport = New SqlDataAdapter(strSQL.ToString, cnSQL)
     daReport.SelectCommand.Parameters.AddWithValue("@ReportNumber", ReportNumber)
     dt = New DataTable("Reports")
-    daReport.Fill(dt)
+    Try
+      daReport.Fill(dt)
+    Finally
+      cnSQL.Close()
+    End Try
 
     'Get the report
     RptRow = dt.Rows(0)
@@ -366,8 +372,6 @@ Public Class frmMain
     ' Closing the writer also closes fsDownload, so the file is complete before
     ' crReportDocument.Load reads it.
     binWriter.Close()
-
-    cnSQL.Close()
 
     'Return the file name
     DownloadTemplateToTemp = strReportLocation
@@ -683,9 +687,9 @@ Public Class frmMain
     'Open the file
     diskfs = New FileStream(sReportLocation, FileMode.Create)
 
-    ' Matched exactly, unlike the UCase test above; any other value writes nothing into the file
+    ' Matched in any case, like the UCase test above; any other value writes nothing into the file
     ' that FileMode.Create has already created or emptied.
-    Select Case RptRow("RPTHFormat")
+    Select Case UCase(RptRow("RPTHFormat"))
       Case "C"
         'Get binary from table
         Dim binWriter As BinaryWriter
@@ -704,6 +708,7 @@ Public Class frmMain
         txtWriter.Write(RptRow("RPTHReportLayout"))
         txtWriter.Close()
     End Select
+    diskfs.Close()
 
     cnSQL.Close()
 
@@ -755,6 +760,8 @@ Public Class frmMain
     Dim TagInfo As String = ""
     Dim ReportNumber As String = ""
     Dim sReportFormat As String = ""
+
+    If treeReports.SelectedNodes.Count = 0 Then Exit Sub
 
     Dim aryTagValue
 

@@ -9,37 +9,36 @@ Public Class frmSettings
     End Sub
 
     Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
-        ' The startup fields change even when the test later fails.
+        Dim cnTest As String = "server=" & Me.txtServer.Text & ";database=" & Me.txtDatabase.Text & ";uid=" & Me.txtSQLLoginID.Text _
+                    & ";pwd=" & Me.txtSQLLoginPassword.Text & ";"
+
+        Dim nCount As Integer = 0
+
+        Try
+            ' The test query runs before anything is set or saved, so a failed connection leaves the
+            ' startup fields, the stored settings and the DSN unchanged and keeps the dialog open.
+            nCount = GetCount("Select count(*) from MPDC", cnTest)
+        Catch ex As Exception
+            MsgBox("Unable to connect to the PDExpress database using these settings.", MsgBoxStyle.OkOnly, "Unable to Connect to PDExpress")
+            Exit Sub
+        End Try
+
         startup.SQLServerName = Me.txtServer.Text
         startup.SQLDatabaseName = Me.txtDatabase.Text
         startup.SQLLoginID = Me.txtSQLLoginID.Text
         startup.SQLLoginPassword = Me.txtSQLLoginPassword.Text
         startup.ODBCDSN = Me.txtODBCDSN.Text
+        startup.cnString = cnTest
 
-        startup.cnString = "server=" & startup.SQLServerName & ";database=" & startup.SQLDatabaseName & ";uid=" & startup.SQLLoginID _
-                    & ";pwd=" & startup.SQLLoginPassword & ";"
+        Common.UpdateAppSetting("SQLServerName", Me.txtServer.Text)
+        Common.UpdateAppSetting("SQLDatabaseName", Me.txtDatabase.Text)
+        Common.UpdateAppSetting("SQLLoginID", Me.txtSQLLoginID.Text)
+        Common.UpdateAppSetting("SQLLoginPassword", Me.txtSQLLoginPassword.Text)
+        Common.UpdateAppSetting("ODBCDataSourceName", Me.txtODBCDSN.Text)
 
-        Dim nCount As Integer = 0
-
-        Try
-            ' The test query runs before anything is saved, so a failed connection leaves the
-            ' stored settings and the DSN unchanged and keeps the dialog open.
-            nCount = GetCount("Select count(*) from MPDC", startup.cnString)
-            Common.UpdateAppSetting("SQLServerName", Me.txtServer.Text)
-            Common.UpdateAppSetting("SQLDatabaseName", Me.txtDatabase.Text)
-            Common.UpdateAppSetting("SQLLoginID", Me.txtSQLLoginID.Text)
-            Common.UpdateAppSetting("SQLLoginPassword", Me.txtSQLLoginPassword.Text)
-            Common.UpdateAppSetting("ODBCDataSourceName", Me.txtODBCDSN.Text)
-
-            ' An exception from CreateODBCDSN or RunMain also lands in the catch and shows the
-            ' connection message.
-            CreateODBCDSN(Me.txtODBCDSN.Text)
-            Me.Hide()
-            RunMain(False)
-
-        Catch ex As Exception
-            MsgBox("Unable to connect to the PDExpress database using these settings.", MsgBoxStyle.OkOnly, "Unable to Connect to PDExpress")
-        End Try
+        If Not CreateODBCDSN(Me.txtODBCDSN.Text) Then Exit Sub
+        Me.Hide()
+        RunMain(False)
 
     End Sub
 

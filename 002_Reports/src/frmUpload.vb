@@ -106,12 +106,14 @@ Public Class frmUpload
                 FileReader = New BinaryReader(FileName)
 
                 If FileName.Length = 0 Then
+                    FileReader.Close()
                     MsgBox("The report file is corrupted or invalid.", vbExclamation, "Unrecognizable Report File")
                     Exit Sub
                 End If
 
                 'Set Up Data for Insert On SQL Server
                 TemplateFile = FileReader.ReadBytes(FileName.Length)
+                FileReader.Close()
 
                 SQLCommand = "Insert Into RPTH (" &
                                 "RPTHName," &
@@ -136,6 +138,7 @@ Public Class frmUpload
 
                 'Set Up Data for Insert On SQL Server
                 TemplateFile = TemplateFileReader.ReadToEnd
+                TemplateFileReader.Close()
 
                 If Len(TemplateFile) = 0 Then
                     MsgBox("The report file is corrupted or invalid.", vbExclamation, "Unrecognizable Report File")
@@ -207,10 +210,12 @@ Public Class frmUpload
         par5.Value = If(LoggedInStaffID, "")
         SQL.Parameters.Add(par5)
 
-        SQL.ExecuteNonQuery()
-
-        SQL = Nothing
-        cn.Close()
+        Try
+            SQL.ExecuteNonQuery()
+        Finally
+            SQL = Nothing
+            cn.Close()
+        End Try
 
         ' The new row is found as this user's most recent upload, so this must run after the
         ' insert above has completed.

@@ -60,7 +60,7 @@ Module startup
         End Try
 
         ' ** See if the ODBC DSN is created for the server support old Crystal Reports
-        CreateODBCDSN(ODBCDSN)
+        If Not CreateODBCDSN(ODBCDSN) Then Exit Sub
 
         ' ** Read in the license key
         Dim Count2 As Integer = 0
@@ -107,8 +107,9 @@ Module startup
 
     ''' <summary>
     ''' Writes under HKEY_LOCAL_MACHINE, so this needs rights to change the system ODBC settings.
+    ''' False when the DSN could not be written; the application is then ending.
     ''' </summary>
-    Public Sub CreateODBCDSN(ByVal DSNName As String)
+    Public Function CreateODBCDSN(ByVal DSNName As String) As Boolean
         Try
             ' Local Machine (Web Server): HKEY_LOCAL_MACHINE\SOFTWARE\ODBC\ODBC.INI
             Dim RegKey_LocalODBC As RegistryKey
@@ -122,7 +123,7 @@ Module startup
             If IsNothing(RegKey_LocalODBC) Then
                 MsgBox("Unable to create ODBC System DSN because the ODBC.INI registry entry does not exist.", MsgBoxStyle.Information, "Unable to Create ODBC DSN")
                 Application.Exit()
-                Exit Sub
+                Exit Function
             End If
 
             ' Existance of ODBC.INIODBC Data Sources
@@ -132,7 +133,7 @@ Module startup
             ' the config file.
             If IsNothing(RegKey_Sources) Then
                 ' Create Data Source Key
-                RegKey_LocalODBC.CreateSubKey(ODBCDSN)
+                RegKey_LocalODBC.CreateSubKey(ODBCDSN).Close()
                 RegKey_LocalODBC.Flush()
 
                 ' Assign settings to registry
@@ -148,6 +149,7 @@ Module startup
                 RegKey_Source.Close()
             Else
                 ' DSN exists, update its settings
+                RegKey_Sources.Close()
                 RegKey_Sources = RegKey_LocalMachine.OpenSubKey("Software\ODBC\ODBC.INI\" & ODBCDSN, True)
 
                 RegKey_Sources.SetValue("Database", SQLDatabaseName)
@@ -157,12 +159,14 @@ Module startup
                 RegKey_Sources.Flush()
                 RegKey_Sources.Close()
             End If
+            RegKey_LocalODBC.Close()
+            CreateODBCDSN = True
         Catch
             ' Every exception in this method shows this permission message, whatever its cause.
             MsgBox("Unable to create ODBC System DSN because permission to the user's Registry (HKEY_Local_Machine\Software\ODBC\ODBC.INI) is restricted.", MsgBoxStyle.Information, "Unable to Create ODBC DSN")
             Application.Exit()
-            Exit Sub
+            Exit Function
         End Try
-    End Sub
+    End Function
 
 End Module

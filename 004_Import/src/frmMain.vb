@@ -485,14 +485,14 @@ Public Class frmMain
     Private Function GetColCount() As Long
         Dim intCount As Long = 0
         For i As Integer = 0 To fpsheet.Sheets(0).ColumnCount - 1
-            If Len(fpsheet.Sheets(0).Columns(i).Label) > 0 Then intCount = intCount + 1
+            If Len(fpsheet.Sheets(0).Columns(i).Label) > 0 Then intCount = i + 1
         Next
         Return intCount
     End Function
     Private Function GetRowCount() As Long
         Dim intCount As Long
         For i As Integer = 0 To fpsheet.Sheets(0).RowCount - 1
-            If Len(fpsheet.Sheets(0).Cells(i, 0).Text) > 0 Then intCount = intCount + 1
+            If Len(fpsheet.Sheets(0).Cells(i, 0).Text) > 0 Then intCount = i + 1
         Next
         Return intCount
     End Function
@@ -572,6 +572,7 @@ Public Class frmMain
                         'Remove error color coding for this field (indicating that this validation is being re-run after corrections have been made)
                         fpsheet.Sheets(0).Cells(intRow, intCurrentColumn).Note = ""
                         fpsheet.Sheets(0).SetNote(intRow, intCurrentColumn, "")
+                        fpsheet.Sheets(0).Cells(intRow, intCurrentColumn).BackColor = Color.Empty
 
                         If Len(CurrValue) = 0 Then
                             'VALIDATE FOR REQUIRED FIELDS
@@ -848,7 +849,7 @@ Public Class frmMain
     End Sub
 
     Private Sub WriteImportLogEntry(ByVal msg As String, ByVal Row As Long)
-        If TotalErrorCount > fpsheet.Sheets(2).RowCount Then
+        If Row >= fpsheet.Sheets(2).RowCount Then
             fpsheet.Sheets(2).RowCount = fpsheet.Sheets(2).RowCount + 50
         End If
         fpsheet.Sheets(2).Cells(Row, 0).Value = msg
@@ -887,6 +888,7 @@ Public Class frmMain
 
     Private Sub ImportData()
 
+        Dim cn As SqlClient.SqlConnection = Nothing
         Try
 
             fpsheet.SuspendLayout()
@@ -966,7 +968,6 @@ Public Class frmMain
             Next
 
             'Import Data
-            Dim cn As SqlClient.SqlConnection
             Dim rowCount As Integer = 0
             cn = New SqlClient.SqlConnection
             cn.ConnectionString = CnString
@@ -1098,14 +1099,15 @@ NextCell:
                 sbMessage.Text = "Import completed. Records Added: [" & RecsAdded & "], Updated: [" & RecsUpdated & "], Skipped: [" & RecsSkipped & "], Value List Items added: [" & VLItemsAdded & "]"
             End If
 
+        Catch ex As Exception
+            If cn IsNot Nothing Then cn.Close()
+            MsgBox("Unable to import the data." & vbNewLine & vbNewLine & ex.Message, MsgBoxStyle.Exclamation, "Unable to Import Data")
+        Finally
             sbProgress.Visible = False
             ToolStopImport.Visible = False
             toolImport.Visible = True
 
             'Set spreadsheet off for Import
-            fpsheet.ResumeLayout()
-
-        Catch ex As Exception
             fpsheet.ResumeLayout()
         End Try
 
@@ -1545,6 +1547,7 @@ NEXTROW:
                                    vbNewLine & vbNewLine)
                         sbm.Append("Performing this operation would prevent anyone from logging in to the system.")
                         MsgBox(sbm.ToString, MsgBoxStyle.Exclamation, "Unable to Delete Records in Table")
+                        cn.Close()
                         Exit Sub
                     End If
                 End If

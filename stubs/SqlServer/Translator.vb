@@ -259,7 +259,7 @@ Public Module Translator
     End Function
 
     Private Function Rewritten(ByVal w As String) As Boolean
-        Return {"LEFT", "RIGHT", "CONVERT", "ISNULL", "LEN", "GETDATE", "COLUMNPROPERTY", "OBJECT_ID", "ENCRYPTBYKEY", "DECRYPTBYKEY", "KEY_GUID"}.Contains(w)
+        Return {"LEFT", "RIGHT", "CONVERT", "ISNULL", "LEN", "GETDATE", "COLUMNPROPERTY", "OBJECT_ID", "ENCRYPTBYKEY", "DECRYPTBYKEY", "KEY_GUID", "SCOPE_IDENTITY"}.Contains(w)
     End Function
 
     Private Function CallText(ByVal w As String, ByVal a As List(Of String), ByVal raw As List(Of String)) As String
@@ -273,6 +273,7 @@ Public Module Translator
             Case "ENCRYPTBYKEY" : Return "_ts_encrypt(" & String.Join(", ", a) & ")"
             Case "DECRYPTBYKEY" : Return "_ts_decrypt(" & a(0) & ")"
             Case "KEY_GUID" : Return "_ts_keyguid(" & a(0) & ")"
+            Case "SCOPE_IDENTITY" : Return "last_insert_rowid()"
             Case "COLUMNPROPERTY"
                 Dim obj As String = If(a(0).StartsWith("_ts_objname("), a(0), "_ts_objname(" & a(0) & ")")
                 Return "(SELECT _ts_colprop(type, hidden, " & a(2) & ") FROM pragma_table_xinfo(" & obj & ") WHERE name = " & a(1) & " COLLATE NOCASE)"
