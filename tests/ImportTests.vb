@@ -418,6 +418,7 @@ Public Class ImportTests
                     Assert.Contains("Unable to connect to the PDExpress database using these settings.", Answers.Text)
                 End Using
                 Assert.Equal("pdexpress", Reports.Common.GetAppSetting("SQLLoginPassword"))
+                Assert.Equal(Db.ConnectionString, startup.cnString)
                 Settings.txtSQLLoginPassword.Text = "pdexpress"
                 Settings.txtServer.Text = "localhost," & Db.Port
                 Using Answers As New Dialogs("OK")

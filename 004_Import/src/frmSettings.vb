@@ -10,17 +10,18 @@ Public Class frmSettings
     End Sub
 
     Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
-        ' These globals and cnString keep the typed values even when the test fails.
-        SQLServerName = txtServer.Text
-        SQLDatabaseName = txtDatabase.Text
-        SQLLoginID = txtSQLLoginID.Text
-        SQLLoginPassword = txtSQLLoginPassword.Text
-        cnString = "server=" & SQLServerName & ";database=" & SQLDatabaseName & ";uid=" & SQLLoginID & ";pwd=" & SQLLoginPassword & ";"
+        ' These globals and cnString take the typed values only once the test passes.
+        Dim cnTest As String = "server=" & txtServer.Text & ";database=" & txtDatabase.Text & ";uid=" & txtSQLLoginID.Text & ";pwd=" & txtSQLLoginPassword.Text & ";"
         Dim cnt As Integer = 0
         Try
             ' Any exception from this count, including a missing MPDC table, skips the saving
             ' below and shows the message.
-            cnt = GetCount("Select count(*) from MPDC", cnString)
+            cnt = GetCount("Select count(*) from MPDC", cnTest)
+            SQLServerName = txtServer.Text
+            SQLDatabaseName = txtDatabase.Text
+            SQLLoginID = txtSQLLoginID.Text
+            SQLLoginPassword = txtSQLLoginPassword.Text
+            cnString = cnTest
 
             UpdateAppSetting("SQLServerName", txtServer.Text)
             UpdateAppSetting("SQLDatabaseName", txtDatabase.Text)
