@@ -1091,8 +1091,6 @@ NextCell:
 
             Next
 
-            cn.Close()
-
             If StopProcess = True Then
                 sbMessage.Text = "Import stopped at row: [" & currentrow & "]. Records Added: [" & RecsAdded & "], Updated: [" & RecsUpdated & "], Skipped: [" & RecsSkipped & "]"
             Else
@@ -1100,9 +1098,9 @@ NextCell:
             End If
 
         Catch ex As Exception
-            If cn IsNot Nothing Then cn.Close()
             MsgBox("Unable to import the data." & vbNewLine & vbNewLine & ex.Message, MsgBoxStyle.Exclamation, "Unable to Import Data")
         Finally
+            If cn IsNot Nothing Then cn.Close()
             sbProgress.Visible = False
             ToolStopImport.Visible = False
             toolImport.Visible = True
