@@ -80,7 +80,7 @@ Public Class frmEditQuery
                     End Using
                 Catch ex As SqlClient.SqlException
                     msg(0) = "INVALID"
-                    msg(1) = "The server responded (" & ex.Message.ToString & ") when attempting to run the Query."
+                    msg(1) = "The server responded (" & ex.Message & ") when attempting to run the Query."
                 End Try
             Else
                 msg(0) = "INVALID"

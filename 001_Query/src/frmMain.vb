@@ -427,8 +427,8 @@ Public Class frmMain
                 Query.Append("Are you sure you want to proceed?" & vbCrLf)
                 intResponse = 0
                 intResponse = MsgBox(Query.ToString, MsgBoxStyle.OkCancel + MsgBoxStyle.Information, "Mass Update Confirmation")
-                ' 1 is MsgBoxResult.Ok; Cancel runs nothing.
-                If intResponse = 1 Then RunNonRecordQuery()
+                ' Cancel runs nothing.
+                If intResponse = MsgBoxResult.Ok Then RunNonRecordQuery()
             ' Every other type, "UNRECOGNIZED" included, runs with no confirmation prompt.
             Case Else
                 RunNonRecordQuery()
@@ -574,7 +574,7 @@ Public Class frmMain
             End If
 
         Catch ex As Exception
-            MsgBox(ex.Message.ToString, MsgBoxStyle.Information, "Unable to Run Query")
+            MsgBox(ex.Message, MsgBoxStyle.Information, "Unable to Run Query")
         Finally
             fpResults.ResumeLayout()
             cn.Close()  ' Close the connection
@@ -591,7 +591,7 @@ Public Class frmMain
         DestinationSheet.Sheets(0).ColumnCount = TblData.Columns.Count
 
         For Column = 0 To TblData.Columns.Count - 1
-            DestinationSheet.Sheets(0).Columns(Column).Label = TblData.Columns(Column).ColumnName.ToString
+            DestinationSheet.Sheets(0).Columns(Column).Label = TblData.Columns(Column).ColumnName
         Next Column
 
         renderer = New FarPoint.Win.Spread.CellType.ColumnHeaderRenderer
@@ -909,7 +909,7 @@ Public Class frmMain
             report.DataSource = myDataSet
             ' SaveReport reads the query from the report's Tag and stores it with the layout;
             ' without this the saved report has no query.
-            CType(report, DevExpress.XtraReports.UI.XRControl).Tag = txtQuery.Text
+            report.Tag = txtQuery.Text
 
             frmDesign.DesignMdiController.CreateNewReport()
             frmDesign.ActiveDesignPanel.OpenReport(report)
@@ -968,7 +968,7 @@ Public Class frmMain
         rcs.AddCommandHandler(cHandler)
         Dim dockPanel As FieldListDockPanel = New FieldListDockPanel()
         dockPanel = frmDesign.DesignDockManager(DesignDockPanelType.FieldList)
-        DirectCast(dockPanel, TreeViewDesignDockPanel).ExpandAll()
+        dockPanel.ExpandAll()
     End Sub
     ''' <summary>
     ''' Inverse of ExtractQueryFromLayout: returns the layout with Query stored in front of it as
@@ -1160,9 +1160,8 @@ Public Class frmMain
                         Dim intAnswer As Integer
                         intAnswer = 0
                         intAnswer = MsgBox("The report layout has changed. Do you want to save it?", MsgBoxStyle.YesNo, "Unsaved Changes")
-                        ' 6 is MsgBoxResult.Yes; answering No neither saves nor disposes the
-                        ' report.
-                        If intAnswer = 6 Then
+                        ' Answering No neither saves nor disposes the report.
+                        If intAnswer = MsgBoxResult.Yes Then
                             SaveReport()
                             frmDesign.ActiveDesignPanel.Report.Dispose()
                         End If
@@ -1283,7 +1282,7 @@ Public Class frmMain
                     ' the two formats in step.
                     frmDesign.DesignMdiController.XtraTabbedMdiManager.SelectedPage.Text = LOReader("RPTHName").ToString & " (" & frmMain.SelectedReportID & ")"
                     report.Bands(0).Visible = True
-                    CType(frmDesign.ActiveDesignPanel.Report, DevExpress.XtraReports.UI.XRControl).Tag = strQuery(0)
+                    frmDesign.ActiveDesignPanel.Report.Tag = strQuery(0)
 
                     n = 0
                     For Each DB In frmDesign.ActiveDesignPanel.Report.Bands
@@ -1309,7 +1308,7 @@ Public Class frmMain
                                     DB.Controls.Remove(Temp(n))
                                     If lngFieldCount > 0 Then sbFields.Append(", ")
                                     'Write each removed field to the string builder
-                                    sbFields.Append(Temp(n).DataBindings(0).DataMember.ToString)
+                                    sbFields.Append(Temp(n).DataBindings(0).DataMember)
                                     lngFieldCount += 1
                                 Next
                             End If
@@ -1324,8 +1323,7 @@ Public Class frmMain
                     sbMessage.Append(frmMain.ExtractSQLMessage(exdb.ToString) & vbCrLf & vbCrLf)
                     sbMessage.Append("Do you want to edit the original query used to create this report?" & vbCrLf & vbCrLf)
                     Dim intEdit As Integer = MsgBox(sbMessage.ToString, MsgBoxStyle.YesNo, "Unable to Open Report")
-                    ' 6 is MsgBoxResult.Yes.
-                    If intEdit = 6 Then
+                    If intEdit = MsgBoxResult.Yes Then
                         Dim dlg As New frmEditQuery
                         dlg.txtEditQuery.Text = strQuery(0)
                         dlg.ReportID = frmMain.SelectedReportID
@@ -1342,7 +1340,7 @@ Public Class frmMain
             'Reset the field list due to the changed report layout and/or content.
             BandSelector = New FieldListDockPanel
             BandSelector = frmDesign.DesignDockManager(DevExpress.XtraReports.UserDesigner.DesignDockPanelType.FieldList)
-            DirectCast(BandSelector, TreeViewDesignDockPanel).ExpandAll()
+            BandSelector.ExpandAll()
             frmDesign.DesignBarManager.Toolbar.ItemLinks(2).Visible = True
 
             If lngFieldCount > 0 Then
@@ -1357,7 +1355,7 @@ Public Class frmMain
             sb.Append("There is no datasource query for this report." & vbCrLf)
             sb.Append("Do you want to enter one now?" & vbCrLf & vbCrLf)
             Dim intEdit As Integer = MsgBox(sb.ToString, MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "Unable to Open Report")
-            If intEdit = 6 Then
+            If intEdit = MsgBoxResult.Yes Then
                 Dim dlg As New frmEditQuery
                 dlg.txtEditQuery.Text = ""
                 dlg.ReportID = frmMain.SelectedReportID
@@ -1449,7 +1447,7 @@ Public Class frmMain
             ' The report's Tag carries the query text set when the report was created or opened,
             ' and that is what gets stored in front of the layout. A report whose Tag was never
             ' set is stored with an empty query, and OpenReport then sends it to EditQuery.
-            data = frmMain.EmbedQueryInLayout(data, CType(frmDesign.ActiveDesignPanel.Report, DevExpress.XtraReports.UI.XRControl).Tag)
+            data = frmMain.EmbedQueryInLayout(data, frmDesign.ActiveDesignPanel.Report.Tag)
 
             Dim cn As SqlConnection
             cn = New SqlConnection
@@ -1611,11 +1609,11 @@ Public Class frmMain
                 frmDesign.DesignMdiController.XtraTabbedMdiManager.Pages(frmDesign.DesignMdiController.XtraTabbedMdiManager.Pages.Count - 1).Text = "New Report"
                 frmDesign.DesignBarManager.Toolbar.ItemLinks(2).Visible = True
                 ' SaveReport stores this Tag text as the report's query.
-                CType(report, DevExpress.XtraReports.UI.XRControl).Tag = frmMain.txtQuery.Text
+                report.Tag = frmMain.txtQuery.Text
 
                 Dim fd As New DevExpress.XtraReports.UserDesigner.FieldListDockPanel
                 fd = frmDesign.DesignDockManager(DevExpress.XtraReports.UserDesigner.DesignDockPanelType.FieldList)
-                DirectCast(fd, TreeViewDesignDockPanel).ExpandAll()
+                fd.ExpandAll()
                 cn.Close()
 
             Else

@@ -79,9 +79,8 @@ Public Class frmReportList
             Exit Sub
         End If
 
-        result = MsgBox("Are you sure you want to delete the selected report?", CType(MsgBoxStyle.OkCancel, MsgBoxStyle), "Confirm Delete")
-        ' MsgBox returns a MsgBoxResult. This comparison holds because Cancel is 2 in both enums.
-        If result = DialogResult.Cancel Then
+        result = MsgBox("Are you sure you want to delete the selected report?", MsgBoxStyle.OkCancel, "Confirm Delete")
+        If result = MsgBoxResult.Cancel Then
             Exit Sub
         End If
 

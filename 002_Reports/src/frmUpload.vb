@@ -31,8 +31,7 @@ Public Class frmUpload
 
         lRet = dlgOpen.ShowDialog
 
-        ' ShowDialog returns DialogResult.Cancel, which has the same value (2) as vbCancel.
-        If lRet = vbCancel Then
+        If lRet = DialogResult.Cancel Then
             Exit Sub
         Else
             OpenFileName = dlgOpen.FileName

@@ -122,7 +122,7 @@ Public Class frmMain
                 fpsheet.Sheets(SheetIndex).SheetName = "Import Data"
 
                 Dim renderer1 As New FarPoint.Win.Spread.CellType.ColumnHeaderRenderer
-                DirectCast(renderer1, ColumnHeaderRenderer).WordWrap = False
+                renderer1.WordWrap = False
                 For Each c As FarPoint.Win.Spread.Column In fpsheet.Sheets(0).ColumnHeader.Columns
                     c.Renderer = renderer1
                 Next
@@ -390,7 +390,7 @@ Public Class frmMain
             i = i + 1
         Next
         Dim Renderer As New FarPoint.Win.Spread.CellType.ColumnHeaderRenderer
-        DirectCast(Renderer, ColumnHeaderRenderer).WordWrap = False
+        Renderer.WordWrap = False
         For Each c As FarPoint.Win.Spread.Column In fpsheet.Sheets(0).ColumnHeader.Columns
             c.Renderer = Renderer
         Next
@@ -435,10 +435,10 @@ Public Class frmMain
         End If
 
         Dim sr As StreamReader = New StreamReader(FileName)
-        Dim fileContents As Object = sr.ReadToEnd
+        Dim fileContents As String = sr.ReadToEnd
         sr.Close()
-        fileContents = Replace(CStr(fileContents), "'", "")
-        fileContents = Replace(CStr(fileContents), """", "")
+        fileContents = Replace(fileContents, "'", "")
+        fileContents = Replace(fileContents, """", "")
 
         Dim sw As StreamWriter = New StreamWriter(FileName, False)
         sw.Write(fileContents)
@@ -452,7 +452,7 @@ Public Class frmMain
 
     Private Function IsTabDelimitedFile(ByVal FileName As String) As Boolean
 
-        Dim fileContents As Object
+        Dim fileContents As String
         Dim TabDelimited As Boolean = True
         Dim sr As StreamReader = New StreamReader(FileName)
         fileContents = sr.ReadToEnd
@@ -467,17 +467,17 @@ Public Class frmMain
 
     Private Function ImportFileHasSpecialCharacters(ByVal FileName As String) As Boolean
 
-        Dim fileContents As Object
+        Dim fileContents As String
         Dim HasSpecialCharacters As Boolean = False
         Dim sr As StreamReader = New StreamReader(FileName)
         fileContents = sr.ReadToEnd
         sr.Close()
 
         'Check for apostrophes in file
-        If InStr(CStr(fileContents), "'") > 0 Then HasSpecialCharacters = True
+        If InStr(fileContents, "'") > 0 Then HasSpecialCharacters = True
 
         'Check for Quotations in file
-        If InStr(CStr(fileContents), """") > 0 Then HasSpecialCharacters = True
+        If InStr(fileContents, """") > 0 Then HasSpecialCharacters = True
 
         Return HasSpecialCharacters
 
@@ -1569,7 +1569,7 @@ NEXTROW:
                 Catch ex As Exception
                     sbm = New StringBuilder
                     sbm.Append("Unable to delete all records in the [" & toolTableList.Text & "] table because:" & vbNewLine & vbNewLine)
-                    sbm.Append(ex.Message.ToString)
+                    sbm.Append(ex.Message)
 
                     sbm.Append(vbNewLine & vbNewLine & "when attempting to run:" & vbNewLine & vbNewLine & sb.ToString)
                     cn.Close()
