@@ -7,7 +7,6 @@ Imports DevExpress.XtraReports.UserDesigner
 
 Public Class frmMain
 
-    Private MessageShown As Boolean = False
     ''' <summary>
     ''' CommandHandler sets these through the default frmMain instance before showing frmReportList
     ''' or frmSave and reads them back after the dialog closes.
@@ -145,7 +144,6 @@ Public Class frmMain
         ' entries; spaces are dropped before the split. Example: "Staff.*, Course.*" gives
         ' "Staff.*" and "Course.*". The text needs at least two lines for Lines(1) to exist.
         strSearch = Split(Replace(txtQuery.Lines(1), " ", ""), ",")
-        S = ""
 
         For Each S In strSearch
 
@@ -157,7 +155,6 @@ Public Class frmMain
             SQL.Append("Select Column_name From Information_Schema.Columns ")
             SQL.Append("Where Table_Name = @TableName Order By Ordinal_Position")
 
-            dt = New DataTable
             da = New SqlDataAdapter(SQL.ToString, cn)
             da.SelectCommand.Parameters.AddWithValue("@TableName", tbl)
             dt = New DataTable("Dictionary")
@@ -195,7 +192,6 @@ Public Class frmMain
     End Sub
     Private Sub GetTableDefinition(ByVal TableName As String)
 
-        Dim strSQL As String
         Dim da As SqlDataAdapter
         Dim cn As SqlConnection
         Dim SQL As StringBuilder
@@ -210,10 +206,9 @@ Public Class frmMain
         cn.ConnectionString = cnString
         cn.Open()
 
-        Dim dt As DataTable = New DataTable
+        Dim dt As DataTable = New DataTable("Dictionary")
         da = New SqlDataAdapter(SQL.ToString, cn)
         da.SelectCommand.Parameters.AddWithValue("@TableName", TableName)
-        dt = New DataTable("Dictionary")
         da.Fill(dt)
 
         ' string builder to hold the individual records 
@@ -238,7 +233,6 @@ Public Class frmMain
 
         treeTables.Nodes.Clear()
 
-        Dim strSQL As String
         Dim da As SqlDataAdapter
         Dim cn As SqlConnection
         Dim SQL As StringBuilder
@@ -263,9 +257,8 @@ Public Class frmMain
         cn.ConnectionString = cnString
         cn.Open()
 
-        Dim dt As DataTable = New DataTable
+        Dim dt As DataTable = New DataTable("Tables")
         da = New SqlDataAdapter(SQL.ToString, cn)
-        dt = New DataTable("Tables")
         da.Fill(dt)
         n = 0
 
@@ -289,7 +282,6 @@ Public Class frmMain
 
         treeViews.Nodes.Clear()
 
-        Dim strSQL As String
         Dim da As SqlDataAdapter
         Dim cn As SqlConnection
         Dim SQL As StringBuilder
@@ -306,9 +298,8 @@ Public Class frmMain
         cn.ConnectionString = cnString
         cn.Open()
 
-        Dim dt As DataTable = New DataTable
+        Dim dt As DataTable = New DataTable("Views")
         da = New SqlDataAdapter(SQL.ToString, cn)
-        dt = New DataTable("Views")
         da.Fill(dt)
         n = 0
         If dt.Rows.Count > 0 Then
@@ -335,7 +326,6 @@ Public Class frmMain
 
         treeQueries.Nodes.Clear()
 
-        Dim strSQL As String
         Dim da As SqlDataAdapter
         Dim cn As SqlConnection
         Dim SQL As StringBuilder
@@ -351,9 +341,8 @@ Public Class frmMain
         cn.ConnectionString = cnString
         cn.Open()
 
-        Dim dt As DataTable = New DataTable
+        Dim dt As DataTable = New DataTable("Queries")
         da = New SqlDataAdapter(SQL.ToString, cn)
-        dt = New DataTable("Queries")
         da.Fill(dt)
         n = 0
         If dt.Rows.Count > 0 Then
@@ -425,7 +414,6 @@ Public Class frmMain
                 Query.Append("You are about to run a mass update query.  There is no undo for this." & vbCrLf & vbCrLf)
                 Query.Append("You must restore the database from a back up if the Query produces unintended results." & vbCrLf & vbCrLf)
                 Query.Append("Are you sure you want to proceed?" & vbCrLf)
-                intResponse = 0
                 intResponse = MsgBox(Query.ToString, MsgBoxStyle.OkCancel + MsgBoxStyle.Information, "Mass Update Confirmation")
                 ' Cancel runs nothing.
                 If intResponse = MsgBoxResult.Ok Then RunNonRecordQuery()
@@ -476,7 +464,6 @@ Public Class frmMain
         Dim row As DataRow
         Dim cRow As Integer = 0
         Dim cCol As Integer = 0
-        Dim dColCount As Integer = 0
 
         fpResults.Sheets(0).Reset()
         lblMessage.Text = ""
@@ -491,9 +478,8 @@ Public Class frmMain
         Try
 
             ' Get the Data. The operation is aborted if an error occurs.
-            Dim dt As DataTable = New DataTable
+            Dim dt As DataTable = New DataTable("Tables")
             da = New SqlDataAdapter(txtQuery.Text, cn)
-            dt = New DataTable("Tables")
             da.Fill(dt)
 
             '  If records were returned, write column headings
@@ -693,7 +679,6 @@ Public Class frmMain
 
         fpresults2.SuspendLayout()
 
-        m = 0
         sbProgress.Visible = True
         sbProgress.Maximum = fpResults.Sheets(0).Columns.Count
 
@@ -865,7 +850,6 @@ Public Class frmMain
         If HasValidQuery() Then
             Dim cn As SqlConnection
             Dim da As SqlDataAdapter
-            Dim cmd As SqlCommand
             Dim da2 As SqlDataAdapter
 
             Dim BArray As Byte()
@@ -882,9 +866,8 @@ Public Class frmMain
             strSQL2 = "Select RPTHReportLayout From RPTH Where RPTHFormat = 'T' AND RPTHName Like '$%'"
 
             ' Get the Data. The operation is aborted if an error occurs.
-            Dim dt As DataTable = New DataTable
+            Dim dt As DataTable = New DataTable("Query")
             da2 = New SqlDataAdapter(strSQL2, cn)
-            dt = New DataTable("Query")
             da2.Fill(dt)
 
             Dim LOReader As DataRow
@@ -892,7 +875,6 @@ Public Class frmMain
 
             Dim strQuery() As String
 
-            ReDim strQuery(1)
             strQuery = ExtractQueryFromLayout(LOReader("RPTHReportLayout").ToString)
             ' Only the layout half is used; any query stored with the template is ignored, and the
             ' report gets txtQuery's text instead.
@@ -966,8 +948,7 @@ Public Class frmMain
         'Register the command handler for every new report document, and reuse the existing Field List instead of creating a new one for every document switch. 
         Dim rcs As ReportCommandService = DirectCast(frmDesign.ActiveDesignPanel.GetService(GetType(ReportCommandService)), ReportCommandService)
         rcs.AddCommandHandler(cHandler)
-        Dim dockPanel As FieldListDockPanel = New FieldListDockPanel()
-        dockPanel = frmDesign.DesignDockManager(DesignDockPanelType.FieldList)
+        Dim dockPanel As FieldListDockPanel = frmDesign.DesignDockManager(DesignDockPanelType.FieldList)
         dockPanel.ExpandAll()
     End Sub
     ''' <summary>
@@ -1066,10 +1047,8 @@ Public Class frmMain
     ''' comes back unchanged.
     ''' </summary>
     Public Shared Function UpdateConnectionString(ByVal strReport As String) As String
-        Dim NewRep As String = strReport
         'Change the database connection string to current server and login information.
-        NewRep = Replace(NewRep, "uid=pdexpress;", "uid=" & SQLLoginID & ";pwd=" & SQLLoginPassword & ";")
-        Return NewRep
+        Return Replace(strReport, "uid=pdexpress;", "uid=" & SQLLoginID & ";pwd=" & SQLLoginPassword & ";")
     End Function
     Public Shared Sub DesignMdiController_DesignPanelLoaded(ByVal sender As Object, ByVal e As DevExpress.XtraReports.UserDesigner.DesignerLoadedEventArgs)
 
@@ -1097,15 +1076,12 @@ Public Class frmMain
         Dim REPanel As DevExpress.XtraReports.UserDesigner.ReportExplorerDockPanel
         Dim ERPanel As DevExpress.XtraReports.UserDesigner.ErrorListDockPanel
 
-        REPanel = New DevExpress.XtraReports.UserDesigner.ReportExplorerDockPanel
         REPanel = frmDesign.DesignDockManager(DevExpress.XtraReports.UserDesigner.DesignDockPanelType.ReportExplorer)
         REPanel.Visibility = DevExpress.XtraBars.Docking.DockVisibility.Hidden
 
-        PGPanel = New DevExpress.XtraReports.UserDesigner.PropertyGridDockPanel
         PGPanel = frmDesign.DesignDockManager(DevExpress.XtraReports.UserDesigner.DesignDockPanelType.PropertyGrid)
         PGPanel.Visibility = DevExpress.XtraBars.Docking.DockVisibility.Hidden
 
-        ERPanel = New DevExpress.XtraReports.UserDesigner.ErrorListDockPanel
         ERPanel = frmDesign.DesignDockManager(DevExpress.XtraReports.UserDesigner.DesignDockPanelType.ErrorList)
         ERPanel.Visibility = DevExpress.XtraBars.Docking.DockVisibility.Hidden
 
@@ -1158,7 +1134,6 @@ Public Class frmMain
                     Case ReportState.Changed
 
                         Dim intAnswer As Integer
-                        intAnswer = 0
                         intAnswer = MsgBox("The report layout has changed. Do you want to save it?", MsgBoxStyle.YesNo, "Unsaved Changes")
                         ' Answering No neither saves nor disposes the report.
                         If intAnswer = MsgBoxResult.Yes Then
@@ -1201,8 +1176,6 @@ Public Class frmMain
         Private Sub OpenReport()
 
             Dim cn As SqlConnection
-            Dim da As SqlDataAdapter
-            Dim cmd As SqlCommand
             Dim da2 As SqlDataAdapter
 
             Dim sbFields As StringBuilder
@@ -1228,10 +1201,9 @@ Public Class frmMain
             strSQL = "Select RPTHReportLayout, RPTHName From RPTH Where RPTHNumber = @RPTHNumber"
 
             ' Get the Data. The operation is aborted if an error occurs.
-            Dim dt As DataTable = New DataTable
+            Dim dt As DataTable = New DataTable("Query")
             da2 = New SqlDataAdapter(strSQL, cn)
             da2.SelectCommand.Parameters.AddWithValue("@RPTHNumber", frmMain.SelectedReportID)
-            dt = New DataTable("Query")
             da2.Fill(dt)
 
             Dim LOReader As DataRow
@@ -1241,7 +1213,6 @@ Public Class frmMain
             StrReport = LOReader("RPTHReportLayout").ToString
 
             Dim strQuery() As String
-            ReDim strQuery(1)
             strQuery = frmMain.ExtractQueryFromLayout(StrReport)
             StrReport = strQuery(1)
             ' An empty query part means the layout was stored without one, so the user is offered
@@ -1284,7 +1255,6 @@ Public Class frmMain
                     report.Bands(0).Visible = True
                     frmDesign.ActiveDesignPanel.Report.Tag = strQuery(0)
 
-                    n = 0
                     For Each DB In frmDesign.ActiveDesignPanel.Report.Bands
                         If DB.Controls.Count = 0 Then
                             'Do nothing, the band is empty
@@ -1338,7 +1308,6 @@ Public Class frmMain
             End Try
 
             'Reset the field list due to the changed report layout and/or content.
-            BandSelector = New FieldListDockPanel
             BandSelector = frmDesign.DesignDockManager(DevExpress.XtraReports.UserDesigner.DesignDockPanelType.FieldList)
             BandSelector.ExpandAll()
             frmDesign.DesignBarManager.Toolbar.ItemLinks(2).Visible = True
@@ -1394,7 +1363,6 @@ Public Class frmMain
         Private Function ColumnInDataSet(ByVal DS As DataSet, ByVal CT As DevExpress.XtraReports.UI.XRControl) As Boolean
             Dim DBTemp As String
             Dim ActiveField As System.Data.DataColumn
-            Dim CheckList As Integer
 
             ' An unbound control has nothing to check and counts as present, so it is never
             ' removed.
@@ -1404,7 +1372,6 @@ Public Class frmMain
             ' "Query.", the table name given to Fill. Example: "Query.STAFName" gives "STAFName".
             ' Only the first table is checked, case-insensitively.
             DBTemp = Mid(CT.DataBindings(0).DataMember.ToString, 7)
-            CheckList = 0
             For Each ActiveField In DS.Tables(0).Columns
                 If UCase(DBTemp) = UCase(ActiveField.ColumnName) Then Return True
             Next
@@ -1565,7 +1532,6 @@ Public Class frmMain
 
                 Dim cn As SqlConnection
                 Dim da As SqlDataAdapter
-                Dim cmd As SqlCommand
                 Dim da2 As SqlDataAdapter
 
                 Dim BArray As Byte()
@@ -1579,16 +1545,14 @@ Public Class frmMain
                 strSQL2 = "Select RPTHReportLayout From RPTH Where RPTHFormat = 'T' AND RPTHName Like '$%'"
 
                 ' Get the Data. The operation is aborted if an error occurs.
-                Dim dt As DataTable = New DataTable
+                Dim dt As DataTable = New DataTable("Query")
                 da2 = New SqlDataAdapter(strSQL2, cn)
-                dt = New DataTable("Query")
                 da2.Fill(dt)
 
                 Dim LOReader As DataRow
                 LOReader = dt.Rows(0)
 
                 Dim strQuery() As String
-                ReDim strQuery(1)
                 strQuery = frmMain.ExtractQueryFromLayout(LOReader("RPTHReportLayout").ToString)
                 StrReport = strQuery(1)
                 StrReport = frmMain.UpdateConnectionString(StrReport)
@@ -1611,8 +1575,7 @@ Public Class frmMain
                 ' SaveReport stores this Tag text as the report's query.
                 report.Tag = frmMain.txtQuery.Text
 
-                Dim fd As New DevExpress.XtraReports.UserDesigner.FieldListDockPanel
-                fd = frmDesign.DesignDockManager(DevExpress.XtraReports.UserDesigner.DesignDockPanelType.FieldList)
+                Dim fd As DevExpress.XtraReports.UserDesigner.FieldListDockPanel = frmDesign.DesignDockManager(DevExpress.XtraReports.UserDesigner.DesignDockPanelType.FieldList)
                 fd.ExpandAll()
                 cn.Close()
 

@@ -61,7 +61,7 @@ Public Class frmMain
         Next
 
       Else
-        Dim di As DirectoryInfo = Directory.CreateDirectory(TempSpec)
+        Directory.CreateDirectory(TempSpec)
         TempExistsOrCreated = True
       End If
 
@@ -80,17 +80,12 @@ Public Class frmMain
   Private Sub treeReports_DoubleClick(sender As Object, e As System.EventArgs) Handles treeReports.DoubleClick
 
     'Purpose:  Run the report
-    Dim TagInfo As String = ""
     Dim ReportNumber As String = ""
     Dim sReportFormat As String = ""
 
     If treeReports.SelectedNodes.Count = 0 Then Exit Sub
 
     Dim aryTagValue
-
-    'Get first node
-    TagInfo = ""
-    sReportFormat = ""
 
     'Load the last selected
     aryTagValue = Split(treeReports.SelectedNode.Tag, "|")
@@ -144,17 +139,12 @@ Public Class frmMain
   ''' </summary>
   Private Sub crViewer_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles crViewer.DragDrop
 
-    Dim TagInfo As String = ""
     Dim ReportNumber As String = ""
     Dim sReportFormat As String = ""
 
     If treeReports.SelectedNodes.Count = 0 Then Exit Sub
 
     Dim aryTagValue
-
-    'Get first node
-    TagInfo = ""
-    sReportFormat = ""
 
     'Load the last selected
     aryTagValue = Split(treeReports.SelectedNode.Tag, "|")
@@ -216,7 +206,6 @@ Public Class frmMain
     Dim crReportDocument As CrystalDecisions.CrystalReports.Engine.ReportDocument
     Dim crTable As CrystalDecisions.CrystalReports.Engine.Table
     Dim crTableLogonInfo As CrystalDecisions.Shared.TableLogOnInfo
-    Dim crTableLogonInfos As CrystalDecisions.Shared.TableLogOnInfos
     Dim crTables As CrystalDecisions.CrystalReports.Engine.Tables
 
     Dim iCount As Integer = 0
@@ -233,8 +222,6 @@ Public Class frmMain
     Dim RPTLocation As String = ""
     RPTLocation = DownloadTemplateToTemp(ReportNumber)
 
-    crTableLogonInfos = New CrystalDecisions.Shared.TableLogOnInfos
-    crTableLogonInfo = New CrystalDecisions.Shared.TableLogOnInfo
     crConnection = New CrystalDecisions.Shared.ConnectionInfo
 
     crReportDocument = New CrystalDecisions.CrystalReports.Engine.ReportDocument
@@ -340,12 +327,11 @@ Public Class frmMain
     cnSQL.Open()
 
     'Get Data
-    Dim dt As New DataTable
+    Dim dt As New DataTable("Reports")
 
     'Retrieve the report
     daReport = New SqlDataAdapter(strSQL.ToString, cnSQL)
     daReport.SelectCommand.Parameters.AddWithValue("@ReportNumber", ReportNumber)
-    dt = New DataTable("Reports")
     Try
       daReport.Fill(dt)
     Finally
@@ -388,17 +374,12 @@ Public Class frmMain
   Private Sub btnRun_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRun.Click
 
     'Purpose:  Run the report
-    Dim TagInfo As String = ""
     Dim ReportNumber As String = ""
     Dim sReportFormat As String = ""
 
     If treeReports.SelectedNodes.Count = 0 Then Exit Sub
 
     Dim aryTagValue
-
-    'Get first node
-    TagInfo = ""
-    sReportFormat = ""
 
     'Load the last selected
     aryTagValue = Split(treeReports.SelectedNode.Tag, "|")
@@ -541,16 +522,13 @@ Public Class frmMain
     cnSQL.Open()
 
     'Get Data
-    Dim dt As New DataTable
-    Dim ds As DataSet
+    Dim dt As New DataTable("Reports")
 
     'Load the data
     daReports = New SqlDataAdapter(strSQL.ToString, cnSQL)
     ' A Nothing value would leave @StaffID with no value and the query would fail; an empty
     ' string instead matches no SECR rows and leads to the no-reports message.
     daReports.SelectCommand.Parameters.AddWithValue("@StaffID", If(LoggedInStaffID, ""))
-
-    dt = New DataTable("Reports")
     daReports.Fill(dt)
 
     'Fill the tree
@@ -664,14 +642,11 @@ Public Class frmMain
     cnSQL.Open()
 
     'Get Data
-    Dim dt As New DataTable
-    Dim ds As DataSet
+    Dim dt As New DataTable("Reports")
 
     'Load the data
     daReport = New SqlDataAdapter(strSQL.ToString, cnSQL)
     daReport.SelectCommand.Parameters.AddWithValue("@ReportNumber", aryTagValue(0))
-
-    dt = New DataTable("Reports")
     daReport.Fill(dt)
 
     ' The template may have been deleted since the list was loaded.
@@ -757,17 +732,12 @@ Public Class frmMain
 
   Private Sub arViewer_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs)
 
-    Dim TagInfo As String = ""
     Dim ReportNumber As String = ""
     Dim sReportFormat As String = ""
 
     If treeReports.SelectedNodes.Count = 0 Then Exit Sub
 
     Dim aryTagValue
-
-    'Get first node
-    TagInfo = ""
-    sReportFormat = ""
 
     'Load the last selected
     aryTagValue = Split(treeReports.SelectedNode.Tag, "|")

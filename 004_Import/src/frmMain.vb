@@ -247,7 +247,6 @@ Public Class frmMain
                 sb.Append("Join INFORMATION_SCHEMA.CONSTRAINT_COLUMN_USAGE As C on A.Unique_constraint_name = c.Constraint_Name ")
                 sb.Append("Where A.Constraint_Name = '" & drv.Row("ForeignKeyConstraint").ToString & "'")
                 Dim myDA As SqlClient.SqlDataAdapter = New SqlClient.SqlDataAdapter(sb.ToString, cn)
-                Dim DT As DataTable = New DataTable
                 Dim FKDT As DataTable = New DataTable("Keys")
                 myDA.Fill(FKDT)
                 If FKDT.Rows.Count > 0 Then
@@ -902,12 +901,10 @@ Public Class frmMain
             fpsheet.Sheets(2).RowCount = GetRowCount()
 
             'Variables
-            Dim strFields As String = ""
             Dim strFieldList As String = ""
             Dim strPKFields As String = ""
             Dim strFilter As String = ""
             Dim strMessage As String = ""
-            Dim blnAddError As Boolean = False
             Dim recs As Long = 0
             Dim CurrRow As Integer = 0
             RecsAdded = 0
@@ -1527,7 +1524,7 @@ NEXTROW:
             frmDeleteConfirmation.ShowDialog()
             If ConfirmationStatus = "CONFIRMED" Then
                 Dim sb As StringBuilder = New StringBuilder
-                Dim sbm As StringBuilder = New StringBuilder
+                Dim sbm As StringBuilder
                 sb.Append("Delete From " & toolTableList.Text)
 
                 Dim cn As SqlClient.SqlConnection
