@@ -395,7 +395,7 @@ Public Class frmMain
 
         Dim strType As String
         Dim intResponse As Integer
-        Dim Query As StringBuilder
+        Dim sbPrompt As StringBuilder
 
         ' The type is taken before the "**" markers are stripped; the stripping rewrites txtQuery
         ' and so raises TextChanged.
@@ -410,11 +410,11 @@ Public Class frmMain
                 RunSelectQuery()
             Case "UPDATE", "DELETE"
                 ' Run Non Select Query (Unless an Error Occurs)
-                Query = New StringBuilder
-                Query.Append("You are about to run a mass update query.  There is no undo for this." & vbCrLf & vbCrLf)
-                Query.Append("You must restore the database from a back up if the Query produces unintended results." & vbCrLf & vbCrLf)
-                Query.Append("Are you sure you want to proceed?" & vbCrLf)
-                intResponse = MsgBox(Query.ToString, MsgBoxStyle.OkCancel + MsgBoxStyle.Information, "Mass Update Confirmation")
+                sbPrompt = New StringBuilder
+                sbPrompt.Append("You are about to run a mass update query.  There is no undo for this." & vbCrLf & vbCrLf)
+                sbPrompt.Append("You must restore the database from a back up if the Query produces unintended results." & vbCrLf & vbCrLf)
+                sbPrompt.Append("Are you sure you want to proceed?" & vbCrLf)
+                intResponse = MsgBox(sbPrompt.ToString, MsgBoxStyle.OkCancel + MsgBoxStyle.Information, "Mass Update Confirmation")
                 ' Cancel runs nothing.
                 If intResponse = MsgBoxResult.Ok Then RunNonRecordQuery()
             ' Every other type, "UNRECOGNIZED" included, runs with no confirmation prompt.
@@ -858,24 +858,24 @@ Public Class frmMain
             cn.Open()
 
             Dim StrReport As String = ""
-            Dim strSQL2 As String
+            Dim strSQL As String
 
             ' Loads the template layout: format 'T' with a name beginning with '$'. At least one
             ' such row must exist for Rows(0). With several, the query has no Order By, so the
             ' server decides which comes first.
-            strSQL2 = "Select RPTHReportLayout From RPTH Where RPTHFormat = 'T' AND RPTHName Like '$%'"
+            strSQL = "Select RPTHReportLayout From RPTH Where RPTHFormat = 'T' AND RPTHName Like '$%'"
 
             ' Get the Data. The operation is aborted if an error occurs.
             Dim dt As DataTable = New DataTable("Query")
-            da2 = New SqlDataAdapter(strSQL2, cn)
+            da2 = New SqlDataAdapter(strSQL, cn)
             da2.Fill(dt)
 
-            Dim LOReader As DataRow
-            LOReader = dt.Rows(0)
+            Dim LayoutRow As DataRow
+            LayoutRow = dt.Rows(0)
 
             Dim strQuery() As String
 
-            strQuery = ExtractQueryFromLayout(LOReader("RPTHReportLayout").ToString)
+            strQuery = ExtractQueryFromLayout(LayoutRow("RPTHReportLayout").ToString)
             ' Only the layout half is used; any query stored with the template is ignored, and the
             ' report gets txtQuery's text instead.
             StrReport = strQuery(1)
@@ -1161,7 +1161,7 @@ Public Class frmMain
         ''' Commands not listed return False and stay with the designer.
         ''' </summary>
         Public Overridable Function CanHandleCommand(ByVal command As DevExpress.XtraReports.UserDesigner.ReportCommand) As Boolean Implements DevExpress.XtraReports.UserDesigner.ICommandHandler.CanHandleCommand
-            Dim ableHandleCommand As Boolean = False
+            Dim canHandle As Boolean = False
             Select Case command
                 Case ReportCommand.NewReport, _
                     ReportCommand.OpenFile, _
@@ -1169,9 +1169,9 @@ Public Class frmMain
                     ReportCommand.Exit, _
                     ReportCommand.Closing, _
                     ReportCommand.ShowPreviewTab
-                    ableHandleCommand = True
+                    canHandle = True
             End Select
-            Return ableHandleCommand
+            Return canHandle
         End Function
         Private Sub OpenReport()
 
@@ -1189,7 +1189,7 @@ Public Class frmMain
 
             Dim BArray As Byte()
             Dim lngFieldCount As Integer = 0
-            Dim BandSelector As DevExpress.XtraReports.UserDesigner.FieldListDockPanel
+            Dim FieldListPanel As DevExpress.XtraReports.UserDesigner.FieldListDockPanel
             sbFields = New StringBuilder
 
             cn = New SqlConnection
@@ -1206,11 +1206,11 @@ Public Class frmMain
             da2.SelectCommand.Parameters.AddWithValue("@RPTHNumber", frmMain.SelectedReportID)
             da2.Fill(dt)
 
-            Dim LOReader As DataRow
+            Dim LayoutRow As DataRow
             ' The chosen number must match a row; with none, Rows(0) raises an exception.
-            LOReader = dt.Rows(0)
+            LayoutRow = dt.Rows(0)
 
-            StrReport = LOReader("RPTHReportLayout").ToString
+            StrReport = LayoutRow("RPTHReportLayout").ToString
 
             Dim strQuery() As String
             strQuery = frmMain.ExtractQueryFromLayout(StrReport)
@@ -1229,15 +1229,15 @@ Public Class frmMain
             Dim report As DevExpress.XtraReports.UI.XtraReport = DevExpress.XtraReports.UI.XtraReport.FromStream(ms, True)
 
             'Remove any unmatched fields from the data form band.
-            Dim Temp(1024) As DevExpress.XtraReports.UI.XRControl
+            Dim ControlsToRemove(1024) As DevExpress.XtraReports.UI.XRControl
 
             Try
                 Dim da3 As SqlDataAdapter
                 Dim myDataSet As New DataSet
-                Dim DB As DevExpress.XtraReports.UI.Band
+                Dim ReportBand As DevExpress.XtraReports.UI.Band
                 Dim CT As DevExpress.XtraReports.UI.XRControl
                 Dim i, n As Integer
-                Dim ClctCtrls As DevExpress.XtraReports.UI.XRControlCollection
+                Dim BandControls As DevExpress.XtraReports.UI.XRControlCollection
 
                 Try
                     myDataSet.DataSetName = "PDExpress"
@@ -1251,34 +1251,34 @@ Public Class frmMain
                     frmDesign.DesignMdiController.OpenReport(report)
                     ' SaveReport parses this "name (id)" caption to find the row to update; keep
                     ' the two formats in step.
-                    frmDesign.DesignMdiController.XtraTabbedMdiManager.SelectedPage.Text = LOReader("RPTHName").ToString & " (" & frmMain.SelectedReportID & ")"
+                    frmDesign.DesignMdiController.XtraTabbedMdiManager.SelectedPage.Text = LayoutRow("RPTHName").ToString & " (" & frmMain.SelectedReportID & ")"
                     report.Bands(0).Visible = True
                     frmDesign.ActiveDesignPanel.Report.Tag = strQuery(0)
 
-                    For Each DB In frmDesign.ActiveDesignPanel.Report.Bands
-                        If DB.Controls.Count = 0 Then
+                    For Each ReportBand In frmDesign.ActiveDesignPanel.Report.Bands
+                        If ReportBand.Controls.Count = 0 Then
                             'Do nothing, the band is empty
                         Else
                             'Remove errant field controls from the band
                             i = 0
-                            ClctCtrls = DB.Controls
-                            For Each CT In ClctCtrls
+                            BandControls = ReportBand.Controls
+                            For Each CT In BandControls
                                 'Determine if the column exists in the query
                                 If Not ColumnInDataSet(myDataSet, CT) Then
                                     If IsCalculatedField(CT) Then
                                         'Do not remove the field, it is a calculated field.
                                     Else
                                         i += 1
-                                        Temp(i) = CT
+                                        ControlsToRemove(i) = CT
                                     End If
                                 End If
                             Next
                             If i > 0 Then
                                 For n = 1 To i
-                                    DB.Controls.Remove(Temp(n))
+                                    ReportBand.Controls.Remove(ControlsToRemove(n))
                                     If lngFieldCount > 0 Then sbFields.Append(", ")
                                     'Write each removed field to the string builder
-                                    sbFields.Append(Temp(n).DataBindings(0).DataMember)
+                                    sbFields.Append(ControlsToRemove(n).DataBindings(0).DataMember)
                                     lngFieldCount += 1
                                 Next
                             End If
@@ -1308,8 +1308,8 @@ Public Class frmMain
             End Try
 
             'Reset the field list due to the changed report layout and/or content.
-            BandSelector = frmDesign.DesignDockManager(DevExpress.XtraReports.UserDesigner.DesignDockPanelType.FieldList)
-            BandSelector.ExpandAll()
+            FieldListPanel = frmDesign.DesignDockManager(DevExpress.XtraReports.UserDesigner.DesignDockPanelType.FieldList)
+            FieldListPanel.ExpandAll()
             frmDesign.DesignBarManager.Toolbar.ItemLinks(2).Visible = True
 
             If lngFieldCount > 0 Then
@@ -1340,17 +1340,17 @@ Public Class frmMain
         Private Function IsCalculatedField(ByVal CT As DevExpress.XtraReports.UI.XRControl) As Boolean
             Dim DBTable As String
             Dim DBField As String
-            Dim DBTemp As String
+            Dim DBMember As String
             Dim Result As Boolean = False
 
-            DBTemp = CT.DataBindings(0).DataMember
+            DBMember = CT.DataBindings(0).DataMember
 
-            If Len(DBTemp) = 0 Then Return False
+            If Len(DBMember) = 0 Then Return False
 
-            If InStr(DBTemp, ".") = 0 Then Return False
+            If InStr(DBMember, ".") = 0 Then Return False
 
-            DBTable = Microsoft.VisualBasic.Left(DBTemp, InStr(DBTemp, ".") - 1)
-            DBField = Mid(DBTemp, InStr(DBTemp, ".") + 1)
+            DBTable = Microsoft.VisualBasic.Left(DBMember, InStr(DBMember, ".") - 1)
+            DBField = Mid(DBMember, InStr(DBMember, ".") + 1)
 
             For Each CF As DevExpress.XtraReports.UI.CalculatedField In frmDesign.ActiveDesignPanel.Report.CalculatedFields
                 If CF.DataMember.ToUpper = DBTable.ToUpper And CF.Name.ToUpper = DBField.ToUpper Then
@@ -1361,7 +1361,7 @@ Public Class frmMain
             Return Result
         End Function
         Private Function ColumnInDataSet(ByVal DS As DataSet, ByVal CT As DevExpress.XtraReports.UI.XRControl) As Boolean
-            Dim DBTemp As String
+            Dim DBField As String
             Dim ActiveField As System.Data.DataColumn
 
             ' An unbound control has nothing to check and counts as present, so it is never
@@ -1371,9 +1371,9 @@ Public Class frmMain
             ' DataMember has the form "Query.Column", and Mid from 7 drops the six characters of
             ' "Query.", the table name given to Fill. Example: "Query.STAFName" gives "STAFName".
             ' Only the first table is checked, case-insensitively.
-            DBTemp = Mid(CT.DataBindings(0).DataMember.ToString, 7)
+            DBField = Mid(CT.DataBindings(0).DataMember.ToString, 7)
             For Each ActiveField In DS.Tables(0).Columns
-                If UCase(DBTemp) = UCase(ActiveField.ColumnName) Then Return True
+                If UCase(DBField) = UCase(ActiveField.ColumnName) Then Return True
             Next
 
             Return False
@@ -1540,20 +1540,20 @@ Public Class frmMain
                 cn.Open()
 
                 Dim StrReport As String = ""
-                Dim strSQL2 As String
+                Dim strSQL As String
 
-                strSQL2 = "Select RPTHReportLayout From RPTH Where RPTHFormat = 'T' AND RPTHName Like '$%'"
+                strSQL = "Select RPTHReportLayout From RPTH Where RPTHFormat = 'T' AND RPTHName Like '$%'"
 
                 ' Get the Data. The operation is aborted if an error occurs.
                 Dim dt As DataTable = New DataTable("Query")
-                da2 = New SqlDataAdapter(strSQL2, cn)
+                da2 = New SqlDataAdapter(strSQL, cn)
                 da2.Fill(dt)
 
-                Dim LOReader As DataRow
-                LOReader = dt.Rows(0)
+                Dim LayoutRow As DataRow
+                LayoutRow = dt.Rows(0)
 
                 Dim strQuery() As String
-                strQuery = frmMain.ExtractQueryFromLayout(LOReader("RPTHReportLayout").ToString)
+                strQuery = frmMain.ExtractQueryFromLayout(LayoutRow("RPTHReportLayout").ToString)
                 StrReport = strQuery(1)
                 StrReport = frmMain.UpdateConnectionString(StrReport)
                 BArray = System.Text.Encoding.UTF8.GetBytes(StrReport)

@@ -73,11 +73,11 @@ Public Class frmUpload
 
     Private Sub btnUpload_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnUpload.Click
         Dim TemplateFile As Object = New Object
-        Dim SQLCommand As String = ""
+        Dim strSQL As String = ""
         Dim NewRPTHNumber As Integer
         Dim TemplateFileReader As TextReader
         Dim FileReader As BinaryReader
-        Dim FileName As FileStream
+        Dim fsTemplate As FileStream
 
         If Len(txtReportName.Text) = 0 Then
             MsgBox("The report name is required.", vbExclamation, "Report File Name Required")
@@ -101,20 +101,20 @@ Public Class frmUpload
         Select Case ReportType
             Case "C"
                 'Open Template File
-                FileName = New FileStream(lblTemplateFileName.Text, FileMode.Open)
-                FileReader = New BinaryReader(FileName)
+                fsTemplate = New FileStream(lblTemplateFileName.Text, FileMode.Open)
+                FileReader = New BinaryReader(fsTemplate)
 
-                If FileName.Length = 0 Then
+                If fsTemplate.Length = 0 Then
                     FileReader.Close()
                     MsgBox("The report file is corrupted or invalid.", vbExclamation, "Unrecognizable Report File")
                     Exit Sub
                 End If
 
                 'Set Up Data for Insert On SQL Server
-                TemplateFile = FileReader.ReadBytes(FileName.Length)
+                TemplateFile = FileReader.ReadBytes(fsTemplate.Length)
                 FileReader.Close()
 
-                SQLCommand = "Insert Into RPTH (" &
+                strSQL = "Insert Into RPTH (" &
                                 "RPTHName," &
                                 "RPTHDateUploaded," &
                                 "RPTHFileSize," &
@@ -144,7 +144,7 @@ Public Class frmUpload
                     Exit Sub
                 End If
 
-                SQLCommand = "Insert Into RPTH (" &
+                strSQL = "Insert Into RPTH (" &
                                      "RPTHName," &
                                      "RPTHDateUploaded," &
                                      "RPTHFileSize," &
@@ -164,29 +164,29 @@ Public Class frmUpload
         Dim cn As New SqlConnection
         cn.ConnectionString = cnString
         cn.Open()
-        Dim SQL As New SqlCommand
-        SQL.CommandType = CommandType.Text
-        SQL.Connection = cn
-        SQL.CommandText = SQLCommand
+        Dim cmd As New SqlCommand
+        cmd.CommandType = CommandType.Text
+        cmd.Connection = cn
+        cmd.CommandText = strSQL
 
         Dim par0 As New SqlParameter
         par0.ParameterName = "@RPTNAME"
         par0.SqlDbType = SqlDbType.VarChar
         par0.Value = txtReportName.Text
-        SQL.Parameters.Add(par0)
+        cmd.Parameters.Add(par0)
 
         Dim par1 As New SqlParameter
         par1.ParameterName = "@RPTHDATE"
         par1.SqlDbType = SqlDbType.DateTime
         par1.Value = Now
-        SQL.Parameters.Add(par1)
+        cmd.Parameters.Add(par1)
 
         Dim par2 As New SqlParameter
         par2.ParameterName = "@RPTHSIZE"
         par2.SqlDbType = SqlDbType.Int
         ' RPTHFileSize is always stored as 0.
         par2.Value = 0
-        SQL.Parameters.Add(par2)
+        cmd.Parameters.Add(par2)
 
         Dim par4 As New SqlParameter
         par4.ParameterName = "@RPTHFILE"
@@ -200,19 +200,19 @@ Public Class frmUpload
         End Select
 
         par4.Value = TemplateFile
-        SQL.Parameters.Add(par4)
+        cmd.Parameters.Add(par4)
 
         Dim par5 As New SqlParameter
         par5.ParameterName = "@RPTHUSER"
         par5.SqlDbType = SqlDbType.VarChar
         ' A Nothing staff ID is stored as an empty string.
         par5.Value = If(LoggedInStaffID, "")
-        SQL.Parameters.Add(par5)
+        cmd.Parameters.Add(par5)
 
         Try
-            SQL.ExecuteNonQuery()
+            cmd.ExecuteNonQuery()
         Finally
-            SQL = Nothing
+            cmd = Nothing
             cn.Close()
         End Try
 
@@ -221,14 +221,14 @@ Public Class frmUpload
         NewRPTHNumber = GetValue("Select Top 1 RPTHNumber from RPTH Where RPTHUploadedBy = '" & Replace(LoggedInStaffID, "'", "''") & "' Order By RPTHDateUploaded DESC", cnString)
 
         ' Grants the uploader access to the report just inserted.
-        SQLCommand = "Insert Into SECR (" &
+        strSQL = "Insert Into SECR (" &
                               "SECRStaffID," &
                               "SECRReportNumber" &
                           ") Values ('" &
                               Replace(LoggedInStaffID, "'", "''") & "','" &
                               NewRPTHNumber & "')"
 
-        ExecSQLCommand(SQLCommand, cnString)
+        ExecSQLCommand(strSQL, cnString)
 
         Me.Dispose()
 

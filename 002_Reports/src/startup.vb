@@ -126,7 +126,7 @@ Module startup
                 Exit Function
             End If
 
-            ' Existance of ODBC.INIODBC Data Sources
+            ' Existence of the DSN key under ODBC.INI
             Dim RegKey_Sources As RegistryKey
             RegKey_Sources = RegKey_LocalMachine.OpenSubKey("Software\ODBC\ODBC.INI\" & ODBCDSN, True)
             ' An existing DSN is overwritten every start so it follows the server and database in

@@ -33,7 +33,7 @@ Public Class frmDeleteConfirmation
         End If
     End Sub
 
-    Private Sub frmRemovalConfirmation_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmDeleteConfirmation_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Starting empty keeps Confirm disabled until a fresh ID is typed.
         txtCustomerID.Text = ""
     End Sub
