@@ -366,7 +366,7 @@ Public Class frmMain
 
 #End Region
 
-#Region "Report Delete"
+#Region "Run and Settings"
 
   ''' <summary>
   ''' Same steps as the tree double-click.

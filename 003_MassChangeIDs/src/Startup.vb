@@ -6,7 +6,7 @@ Module startup
     Public SQLLoginPassword As String = ""
 
     Public tblDictionary As New DataTable()
-#Region "Dictionary Code"
+#Region "Start"
 
     <STAThread()> _
     Public Sub Main()

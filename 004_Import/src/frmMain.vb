@@ -1340,12 +1340,12 @@ NEXTROW:
         'CREATE UPDATE COMMAND
         Dim strValueList As String = ""
 
-        Dim sbTemp As StringBuilder = New StringBuilder
-        Dim sbFieldData As StringBuilder = New StringBuilder
+        Dim sbSetFields As StringBuilder = New StringBuilder
+        Dim sbUpdate As StringBuilder = New StringBuilder
 
         Dim blnUpdEncrypt As Boolean = False
         Dim sbUpdEncrypt As StringBuilder = New StringBuilder
-        sbFieldData.Append("Update " & SelectedTable & " Set ")
+        sbUpdate.Append("Update " & SelectedTable & " Set ")
         sbUpdEncrypt.Append("OPEN SYMMETRIC KEY PDExpressEncryptionKey DECRYPTION ")
         sbUpdEncrypt.Append("BY CERTIFICATE PDExpressEncryptionCertificate ")
 
@@ -1397,22 +1397,22 @@ NEXTROW:
                     If UCase(strFieldData) = "<DELETE>" Then
                         Select Case UCase(drv.Row("DataType").ToString)
                             Case "DATETIME"
-                                sbTemp.Append("[" & drv.Row("FieldName").ToString & "] = NULL")
+                                sbSetFields.Append("[" & drv.Row("FieldName").ToString & "] = NULL")
                             Case "MONEY"
-                                sbTemp.Append("[" & drv.Row("FieldName").ToString & "] = '0'")
+                                sbSetFields.Append("[" & drv.Row("FieldName").ToString & "] = '0'")
                             Case "VARCHAR"
-                                sbTemp.Append("[" & drv.Row("FieldName").ToString & "] = ''")
+                                sbSetFields.Append("[" & drv.Row("FieldName").ToString & "] = ''")
                             Case Else
-                                sbTemp.Append("[" & drv.Row("FieldName").ToString & "] = NULL")
+                                sbSetFields.Append("[" & drv.Row("FieldName").ToString & "] = NULL")
                         End Select
                     Else
                         Select Case UCase(drv.Row("FieldName").ToString)
                             Case "STAFPIN"
-                                sbTemp.Append("[STAFPIN_Encrypted] = ENCRYPTBYKEY(KEY_GUID('PDExpressEncryptionKey'),'" & strFieldData & "')")
+                                sbSetFields.Append("[STAFPIN_Encrypted] = ENCRYPTBYKEY(KEY_GUID('PDExpressEncryptionKey'),'" & strFieldData & "')")
                             Case "STAFSSN"
-                                sbTemp.Append("[STAFSSN_Encrypted] = ENCRYPTBYKEY(KEY_GUID('PDExpressEncryptionKey'),'" & strFieldData & "')")
+                                sbSetFields.Append("[STAFSSN_Encrypted] = ENCRYPTBYKEY(KEY_GUID('PDExpressEncryptionKey'),'" & strFieldData & "')")
                             Case Else
-                                sbTemp.Append("[" & drv.Row("FieldName").ToString & "] = '" & strFieldData & "'")
+                                sbSetFields.Append("[" & drv.Row("FieldName").ToString & "] = '" & strFieldData & "'")
                         End Select
                     End If
                 End If
@@ -1424,22 +1424,22 @@ NEXTROW:
                     If UCase(strFieldData) = "<DELETE>" Then
                         Select Case UCase(drv.Row("DataType").ToString)
                             Case "DATETIME"
-                                sbTemp.Append(",[" & drv.Row("FieldName").ToString & "] = NULL")
+                                sbSetFields.Append(",[" & drv.Row("FieldName").ToString & "] = NULL")
                             Case "MONEY"
-                                sbTemp.Append(",[" & drv.Row("FieldName").ToString & "] = '0'")
+                                sbSetFields.Append(",[" & drv.Row("FieldName").ToString & "] = '0'")
                             Case "VARCHAR"
-                                sbTemp.Append(",[" & drv.Row("FieldName").ToString & "] = ''")
+                                sbSetFields.Append(",[" & drv.Row("FieldName").ToString & "] = ''")
                             Case Else
-                                sbTemp.Append(",[" & drv.Row("FieldName").ToString & "] = NULL")
+                                sbSetFields.Append(",[" & drv.Row("FieldName").ToString & "] = NULL")
                         End Select
                     Else
                         Select Case UCase(drv.Row("FieldName").ToString)
                             Case "STAFPIN"
-                                sbTemp.Append(",[STAFPIN_Encrypted] = ENCRYPTBYKEY(KEY_GUID('PDExpressEncryptionKey'),'" & strFieldData & "')")
+                                sbSetFields.Append(",[STAFPIN_Encrypted] = ENCRYPTBYKEY(KEY_GUID('PDExpressEncryptionKey'),'" & strFieldData & "')")
                             Case "STAFSSN"
-                                sbTemp.Append(",[STAFSSN_Encrypted] = ENCRYPTBYKEY(KEY_GUID('PDExpressEncryptionKey'),'" & strFieldData & "')")
+                                sbSetFields.Append(",[STAFSSN_Encrypted] = ENCRYPTBYKEY(KEY_GUID('PDExpressEncryptionKey'),'" & strFieldData & "')")
                             Case Else
-                                sbTemp.Append(",[" & drv.Row("FieldName").ToString & "] = '" & strFieldData & "'")
+                                sbSetFields.Append(",[" & drv.Row("FieldName").ToString & "] = '" & strFieldData & "'")
                         End Select
                     End If
                 End If
@@ -1450,7 +1450,7 @@ NEXTROW:
 
         Next
 
-        sbTemp.Append(" Where " & strFilter)
+        sbSetFields.Append(" Where " & strFilter)
 
         Dim sb As StringBuilder = New StringBuilder
 
@@ -1459,8 +1459,8 @@ NEXTROW:
         End If
 
         'command to update table values
-        sb.Append(sbFieldData.ToString)
-        sb.Append(sbTemp.ToString)
+        sb.Append(sbUpdate.ToString)
+        sb.Append(sbSetFields.ToString)
 
         strSQLUpdate = sb.ToString
 
