@@ -105,7 +105,6 @@ Public Class ImportTests
                          "Select CONVERT(VARCHAR(30), DECRYPTBYKEY(" & Column & ")) From Staff Where STAFStaffID = @p0", StaffID)
     End Function
 
-    ' I1
     <Fact>
     Public Sub ChoosingATableBuildsItsDictionaryAndWarnsAtTheStaffLimit()
         Dim StaffCount As Integer = CInt(Db.Scalar("Select Count(*) From Staff"))
@@ -131,7 +130,6 @@ Public Class ImportTests
         End Using
     End Sub
 
-    ' I2 and New
     <Fact>
     Public Sub OpeningADataFileLoadsAndMapsItNewClearsIt()
         Using S As New Started()
@@ -165,7 +163,6 @@ Public Class ImportTests
         End Using
     End Sub
 
-    ' I3
     <Fact>
     Public Sub DoubleClickingAHeadingMapsOrClearsTheColumn()
         Using S As New Started()
@@ -195,7 +192,6 @@ Public Class ImportTests
         End Using
     End Sub
 
-    ' I4
     <Fact>
     Public Sub ValidateMarksErrorsAndWritesTheValidationLog()
         Using S As New Started()
@@ -246,7 +242,6 @@ Public Class ImportTests
         End Using
     End Sub
 
-    ' I5
     <Fact>
     Public Sub ImportAddsUpdatesSkipsAndAddsValueListItems()
         Using S As New Started()
@@ -328,7 +323,6 @@ Public Class ImportTests
         End Using
     End Sub
 
-    ' I6
     <Fact>
     Public Sub SaveDataWritesTheSheetAsTabDelimitedText()
         Using S As New Started()
@@ -346,7 +340,6 @@ Public Class ImportTests
         End Using
     End Sub
 
-    ' I7
     <Fact>
     Public Sub DeleteAllRecordsKeepsThePDExpressAccountAndItsBuilding()
         Using S As New Started()
@@ -404,7 +397,7 @@ Public Class ImportTests
         End Using
     End Sub
 
-    ' S3 (its button is hidden in frmMain's design; clicked from code)
+    ' Settings: its button is hidden in frmMain's design; clicked from code
     <Fact>
     Public Sub SettingsTestsTheConnectionBeforeSavingAndThenRestarts()
         Try

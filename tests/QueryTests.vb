@@ -148,7 +148,6 @@ Public Class QueryTests
 
     Private Const Marker As String = "/// <XRTypeInfo>"
 
-    ' S1
     <Theory>
     <InlineData(0, "The pdexpress.config settings file is missing or invalid.")>
     <InlineData(1, "Unable to connect to the PDExpress database using the settings in the pdexpress.config")>
@@ -173,7 +172,6 @@ Public Class QueryTests
         End Try
     End Sub
 
-    ' S2
     <Fact>
     Public Sub LoginChecksTheCleanedIDThenTheEncryptedPINAndOpensTheMainWindow()
         Seed()
@@ -198,7 +196,6 @@ Public Class QueryTests
         Application.DoEvents()
     End Sub
 
-    ' Q1
     <Fact>
     Public Sub ListsViewsTablesAndSavedQueriesAndEachTabReloadsItsList()
         Using S As New Started()
@@ -218,7 +215,6 @@ Public Class QueryTests
         End Using
     End Sub
 
-    ' Q2
     <Fact>
     Public Sub DroppingAViewTableOrSavedQueryWritesItsSQLAndRunsIt()
         Using S As New Started()
@@ -239,7 +235,6 @@ Public Class QueryTests
         End Using
     End Sub
 
-    ' Q3
     <Fact>
     Public Sub RunShowsSelectResultsConfirmsMassUpdatesAndShowsServerErrors()
         Using S As New Started()
@@ -266,7 +261,6 @@ Public Class QueryTests
         End Using
     End Sub
 
-    ' Q4
     <Fact>
     Public Sub SaveResultsWritesTheShownRowsWithHeadingsAsTabDelimitedTextOnly()
         Using S As New Started()
@@ -290,7 +284,6 @@ Public Class QueryTests
         End Using
     End Sub
 
-    ' Q5
     <Fact>
     Public Sub SaveQueryStoresItUnderItsNameAndDeleteAndNewRemoveIt()
         Using S As New Started()
@@ -319,7 +312,7 @@ Public Class QueryTests
         End Using
     End Sub
 
-    ' Q6: the designer from the current query; Save as, Save and New.
+    ' The designer from the current query; Save as, Save and New.
     <Fact>
     Public Sub DesignerMakesANewReportFromTheTemplateAndSavesItWithItsQuery()
         Using S As New Started(Design:=True)
@@ -356,7 +349,7 @@ Public Class QueryTests
         End Using
     End Sub
 
-    ' Q6: Open (frmReportList and its Delete), fields the query lacks removed, and the question on Close.
+    ' Open (frmReportList and its Delete), fields the query lacks removed, and the question on Close.
     <Fact>
     Public Sub OpenRemovesFieldsTheQueryLacksAndCloseAsksToSaveTheChange()
         Const Sql As String = "Select STAFStaffID, STAFFirstName From Staff Where STAFStaffID Like 'qt%'"
@@ -395,7 +388,7 @@ Public Class QueryTests
         End Using
     End Sub
 
-    ' Q6: a failing or missing embedded query offers frmEditQuery, which checks and stores the new one.
+    ' A failing or missing embedded query offers frmEditQuery, which checks and stores the new one.
     <Fact>
     Public Sub OpenOffersToEditAFailingOrMissingQuery()
         Dim Broken As Integer = AddReport("QT broken", "Select STAFNope From Staff|" & Marker & vbCrLf & "Band=Detail" & vbCrLf)
