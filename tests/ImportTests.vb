@@ -397,6 +397,36 @@ Public Class ImportTests
         End Using
     End Sub
 
+    ' The same dialog opens again: the right ID typed and cancelled leaves Confirm disabled at the next opening.
+    ' "OK" answers the deletion's message, should Confirm be enabled there.
+    <Fact>
+    Public Sub DeleteConfirmationOpensAgainWithConfirmDisabled()
+        Using S As New Started()
+            Db.Scalar("Delete From Staff Where STAFStaffID = 'impc1'")
+            Db.Scalar("Insert Into Staff (STAFStaffID, STAFBuildingID) Values ('impc1', 'IMPB1')")
+            ChooseTable(S, "Staff")
+            Dim Enabled As New List(Of Boolean)
+            Dim TypeAndCancel As Action(Of Form) = Sub(Dialog As Form)
+                                                      Dim Confirm As frmDeleteConfirmation = CType(Dialog, frmDeleteConfirmation)
+                                                      Confirm.txtCustomerID.Text = "C000001"
+                                                      GetType(Control).GetMethod("OnKeyUp", Flags).Invoke(Confirm.txtCustomerID, {New KeyEventArgs(Keys.D1)})
+                                                      Enabled.Add(Confirm.btnConfirm.Enabled)
+                                                      Confirm.btnCancel.PerformClick()
+                                                  End Sub
+            Dim ConfirmIfEnabled As Action(Of Form) = Sub(Dialog As Form)
+                                                         Dim Confirm As frmDeleteConfirmation = CType(Dialog, frmDeleteConfirmation)
+                                                         Enabled.Add(Confirm.btnConfirm.Enabled)
+                                                         If Confirm.btnConfirm.Enabled Then Confirm.btnConfirm.PerformClick() Else Confirm.btnCancel.PerformClick()
+                                                     End Sub
+            Using Answers As New Dialogs(TypeAndCancel, ConfirmIfEnabled, "OK")
+                S.Main.toolDelete.PerformClick()
+                S.Main.toolDelete.PerformClick()
+            End Using
+            Assert.Equal({True, False}, Enabled)
+            Assert.Equal(1, Db.Scalar("Select Count(*) From Staff Where STAFStaffID = 'impc1'"))
+        End Using
+    End Sub
+
     ' Settings: its button is hidden in frmMain's design; clicked from code
     <Fact>
     Public Sub SettingsTestsTheConnectionBeforeSavingAndThenRestarts()

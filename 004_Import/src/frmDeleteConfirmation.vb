@@ -34,7 +34,8 @@ Public Class frmDeleteConfirmation
     End Sub
 
     Private Sub frmDeleteConfirmation_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ' Starting empty keeps Confirm disabled until a fresh ID is typed.
+        ' The dialog is shown again after Close: it starts empty, with Confirm disabled until a fresh ID is typed.
         txtCustomerID.Text = ""
+        btnConfirm.Enabled = False
     End Sub
 End Class
